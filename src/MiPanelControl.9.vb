@@ -3,14 +3,6 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Public Class MiPanelControl
     Inherits System.Windows.Forms.UserControl
 
-    <DllImport("dwmapi.dll", EntryPoint:="DwmSetWindowAttribute")>
-    Private Shared Function DwmSetWindowAttribute(hwnd As IntPtr, attr As Integer, ByRef attrValue As Integer, attrSize As Integer) As Integer
-    End Function
-
-    <DllImport("gdi32.dll", EntryPoint:="CreateRoundRectRgn")>
-    Private Shared Function CreateRoundRectRgn(nLeftRect As Integer, nTopRect As Integer, nRightRect As Integer, nBottomRect As Integer, nWidthEllipse As Integer, nHeightEllipse As Integer) As IntPtr
-    End Function
-
 
     Private Sub AplicarEsteticaAVentanaMenu(controlMenu As ToolStripDropDown)
         If controlMenu Is Nothing Then
