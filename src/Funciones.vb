@@ -16,7 +16,7 @@ Module Funciones
 
     Public CargaAppInicial As Boolean
     Public ConexionInternet As Boolean
-    Public VersionEntregaAPP As String
+    Public VersionEntregaAPP As String = "-1"
     Public CtrlActivados As Boolean
 
     ' Version del APP y Versión Core

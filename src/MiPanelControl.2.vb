@@ -13,10 +13,10 @@ Partial Public Class MiPanelControl
 
     Dim hojasAsignadas As New List(Of String)
     Dim arrastrandoNodo As Boolean = False
-    Dim UltimoNombreHojaVisibleSeleccionado As String = ""
+    Public UltimoNombreHojaVisibleSeleccionado As String = ""
     Dim esPrimeraAperturaMenu As Boolean = True
     Dim FrmAyuda As New FrmAyuda()
-    Dim MostrarHojasOcultasEnArbol As Boolean = False
+    Public MostrarHojasOcultasEnArbol As Boolean = False
     Dim _splitterRestauradoAlArranque As Boolean = False
     Dim _ultimoAnchoContenedorProcesado As Integer = 0
     Dim UltimotemaOfficeEstablecido As String = ""

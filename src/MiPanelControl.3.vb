@@ -502,7 +502,7 @@ Partial Public Class MiPanelControl
             configWs = Wb.Sheets("___ConfigTree")
             ' Comprobar la hoja está protegida por si el usuario la desprotegió
             ' desde la interfaz de Excel e intentamos modificar contenido
-            configWs.Protect("<SHEET_PROTECTION_PASSWORD>", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+            configWs.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
         Else
             ' Crear nueva hoja y ocultarla
             configWs = Wb.Sheets.Add()
@@ -510,7 +510,7 @@ Partial Public Class MiPanelControl
             ' A very hidden sheet cannot be unhidden from the Excel interface, and the tree never
             ' lists it.
             configWs.Visible = Excel.XlSheetVisibility.xlSheetVeryHidden
-            configWs.Protect("<SHEET_PROTECTION_PASSWORD>", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+            configWs.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
         End If
 
         Return configWs

@@ -598,7 +598,7 @@ Partial Public Class MiPanelControl
 
                 ' The sheet is protected, so it must be unprotected before Delete can shift cells.
                 ' The Finally protects it again with the same password.
-                hojaConfig.Unprotect("CLAVE_HOJA_PLACEHOLDER")
+                hojaConfig.Unprotect(SEC_HOJA_CONFIG)
 
                 ' ---------------------------------------------------------------------------------------------------------
                 ' Búsqueda directa de la hoja borrada por contenido
@@ -652,7 +652,7 @@ Partial Public Class MiPanelControl
             If libroActual IsNot Nothing AndAlso hojaConfig IsNot Nothing Then
                 ' UserInterfaceOnly blocks edits from the Excel UI but still lets this code write
                 ' to the sheet.
-                hojaConfig.Protect("CLAVE_HOJA_PLACEHOLDER", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                hojaConfig.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
                 libroActual.Application.EnableEvents = True
                 libroActual.Application.ScreenUpdating = True
             End If

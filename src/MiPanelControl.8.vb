@@ -55,7 +55,7 @@ Partial Public Class MiPanelControl
                         End If
                     Next
                     wsConfigNuevo.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVeryHidden
-                    wsConfigNuevo.Protect(Password:="<SHEET_PROTECTION_PASSWORD>", UserInterfaceOnly:=True)
+                    wsConfigNuevo.Protect(Password:=SEC_HOJA_CONFIG, UserInterfaceOnly:=True)
                 End If
             End If
 

@@ -24,6 +24,7 @@ Partial Public Class ThisAddIn
 
 
     Private Sub ThisAddIn_Startup() Handles Me.Startup
+        XlApp = Application
         ' AÑADIMOS EVENTOS PARA LOS CAMBIOS EN EL LIBRO
         AddHandler Application.NewWorkbook, AddressOf Application_NewWorkbook
         AddHandler Application.WorkbookOpen, AddressOf Application_WorkbookOpen
@@ -156,7 +157,7 @@ Partial Public Class ThisAddIn
                     If ExisteHojaFisica(libro, "___ConfigTree") Then
                         Dim hojaConfig As Worksheet = DirectCast(libro.Sheets("___ConfigTree"), Worksheet)
                         Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
-                        hojaConfig.Unprotect("<CONFIG_SHEET_PASSWORD>")
+                        hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                         ' Config layout: column A bounds the rows, and sheet names start in column
                         ' 3 and run right until the first empty cell. Names are matched ignoring
                         ' case.
@@ -176,7 +177,7 @@ Partial Public Class ThisAddIn
                         Next
                         ' UserInterfaceOnly keeps the sheet locked for the user while letting code
                         ' write to it.
-                        hojaConfig.Protect("<CONFIG_SHEET_PASSWORD>", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                        hojaConfig.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
                     End If
                     NombreHojaActiva = hoja.Name
                     PermitirEventos = True
@@ -712,7 +713,7 @@ Partial Public Class ThisAddIn
                             ' re-enter the SheetChange and OnUpdate logic. They are switched back
                             ' on here and in the Catch block.
                             Application.EnableEvents = False
-                            hojaConfig.Unprotect("<CONFIG_SHEET_PASSWORD>")
+                            hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                             ' Actualizamos físicamente la hoja oculta para que que cuadre con la hoja
                             For fila = 1 To lastRow
                                 ' Buscamos columna por columna la coincidencia
@@ -733,7 +734,7 @@ Partial Public Class ThisAddIn
                             Next
 
 
-                            hojaConfig.Protect("<CONFIG_SHEET_PASSWORD>", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                            hojaConfig.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
 
 
                             ' The inventory takes the new name even when no config cell matched.
@@ -876,7 +877,7 @@ Partial Public Class ThisAddIn
             If ExisteHojaFisica(Wb, "___ConfigTree") Then
 
                 Dim hojaConfig As Worksheet = DirectCast(Wb.Sheets("___ConfigTree"), Worksheet)
-                hojaConfig.Unprotect("<CONFIG_SHEET_PASSWORD>")
+                hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                 Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
 
                 Dim historialIndices As New Dictionary(Of String, Integer)
@@ -918,7 +919,7 @@ Partial Public Class ThisAddIn
                         Next
                     End If
                 Next
-                hojaConfig.Protect("<CONFIG_SHEET_PASSWORD>", UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
+                hojaConfig.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
             End If
         Catch ex As Exception
             Debug.WriteLine("Error en reordenador aislado: " & ex.Message)

@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("OfficeStubs"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+60e3a12f34beeca798c2980da67e8d01459ce36a"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+a3817416158ae879cf7d9ab916d629bfabfb9959"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("OfficeStubs"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("OfficeStubs"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
