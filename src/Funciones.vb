@@ -25,7 +25,7 @@ Module Funciones
     Public VersionCore As String = "1.5"
 
     'Ruta inicial para obtener información de la APP
-    Public RutaCoreData As String = "https://apps.example/apps/mtsm/core/v" & VersionCore & "/"
+    Public RutaCoreData As String = My.Settings.ServidorLicencias & VersionCore & "/"
     Public GrupoTieneHojasVisibles As Boolean = False
     Public GrupoTieneHojasOcultas As Boolean = False
     'Almacena el identificador de la máquina en la que se usará el APP
@@ -325,7 +325,7 @@ Module Funciones
                     ' Si no hay información es que no ha guardado ningún tema en el registro
                     '  hasta este momento, por lo que estaría utilizando el Multicolor por 
                     '  defecto de la instalación.
-                    Return "No especificado (Usa Multicolor por defecto)"
+                    Return "Multicolor"
                 End If
             End Using
         Catch ex As Exception

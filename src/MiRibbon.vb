@@ -6,7 +6,7 @@ Imports Microsoft.Office.Tools.Ribbon
 Public Class MiRibbon
     Inherits RibbonBase
 
-    Friend WithEvents btnMostrarOcultar As New RibbonToggleButton With {.Label = "Mostrar/Ocultar panel"}
+    Friend WithEvents btnMostrarOcultar As New RibbonToggleButton With {.Label = "Mostrar/Ocultar panel", .Checked = My.Settings.VisibleOnLoad}
 
     Private Sub btnMostrarOcultar_Click(sender As Object, e As RibbonControlEventArgs) Handles btnMostrarOcultar.Click
         Dim panel = Globals.ThisAddIn.ObtenerPanelDeVentanaActiva()

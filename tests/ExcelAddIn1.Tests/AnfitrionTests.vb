@@ -1,0 +1,41 @@
+Imports Excel = Microsoft.Office.Interop.Excel
+
+''' <summary>H1 y H2: arranque con un panel por ventana y el botón de la cinta.</summary>
+Public Class AnfitrionTests
+    Implements IDisposable
+
+    Private host As ExcelHost.Anfitrion
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        host?.Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub H1_ArrancaConUnPanelPorVentanaQueMuestraLosGruposDelLibro()
+        Dim libro = CrearLibro("Trimestres", {"Enero", "Febrero", "Marzo"}, {"Trimestre", "", "Enero", "Febrero"})
+        host = Arrancar(False, libro)
+        Dim p = Panel(host)
+        Assert.Equal("Hojas y grupos de hojas", p.TreeView1.Nodes(0).Text)
+        Assert.Equal({"Trimestre", "Marzo"}, Hijos(p))
+        Assert.Equal({"Enero", "Febrero"}, Hijos(p, "Trimestre"))
+
+        host.Excel.Workbooks.Open(CrearLibro("Otro", {"Uno"}))
+        Esperar(Function() host.Excel.Windows.Count = 2)
+        Dim segundo = Panel(host, 1)
+        Assert.NotSame(p, segundo)
+        Assert.Equal({"Uno"}, Hijos(segundo))
+    End Sub
+
+    <Fact>
+    Public Sub H2_ElBotonDeLaCintaOcultaYMuestraElPanelDeLaVentanaActiva()
+        host = Arrancar(False, CrearLibro("Cinta", {"Hoja1"}))
+        Dim panel = host.PanelesDe(host.Excel.ActiveWindow).Single()
+        Assert.True(panel.Visible)
+        host.Cinta.btnMostrarOcultar.PerformClick()
+        Assert.False(panel.Visible)
+        Assert.False(ExcelAddIn1.My.Settings.VisibleOnLoad)
+        host.Cinta.btnMostrarOcultar.PerformClick()
+        Assert.True(panel.Visible)
+        Assert.True(ExcelAddIn1.My.Settings.VisibleOnLoad)
+    End Sub
+End Class
