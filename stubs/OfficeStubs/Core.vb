@@ -1,5 +1,5 @@
-' Stand-in for Office core (Microsoft.Office.Core): CommandBars with its OnUpdate event and the
-' task pane dock positions.
+' Sustituto de Office core (Microsoft.Office.Core): CommandBars con su evento OnUpdate y las
+' posiciones de anclaje de los paneles de tareas.
 Namespace Microsoft.Office.Core
     Public Class CommandBars
         Private manejadores As Action
