@@ -161,6 +161,7 @@ Partial Public Class MiPanelControl
                         End If
 
                         Me.BeginInvoke(Sub()
+                                           ProcesarInyeccionDeHojaInterLibros(datosRecibidosChecks, destinoEsGrupo, idGrupoDestino, nombreHojaDestino, soltadoEnLaMitadInferiorDestino)
                                        End Sub)
 
                         arrastrandoNodo = False
