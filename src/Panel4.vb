@@ -188,6 +188,9 @@ Partial Public Class MiPanelControl
         ' Opens a chosen file read-only and hidden, lets the user tick sheets, and copies each
         ' one. The file is always closed without saving, including on cancel or error.
         If libroActual Is Nothing Then Exit Sub
+        ' The target group comes from the current tree selection, not from which menu
+        ' item was used; both import items reach this method the same way.
+        Dim nodoG = Me.TreeView1.SelectedNode
         Dim app = libroActual.Application
         Dim libroTemp As Excel.Workbook = Nothing
 
@@ -240,9 +243,6 @@ Partial Public Class MiPanelControl
                 End If
 
                 app.ScreenUpdating = False
-                ' The target group comes from the current tree selection, not from which menu
-                ' item was used; both import items reach this method the same way.
-                Dim nodoG = Me.TreeView1.SelectedNode
                 Dim cG As Boolean = False
                 Dim iG As Integer = 0
 
