@@ -242,6 +242,8 @@ Partial Public Class ThisAddIn
     ''' Se ejecuta al activar una ventana; sincroniza el botón de la cinta con la visibilidad de su panel
     ''' </summary>
     Private Sub Application_WindowActivate(Wb As Workbook, Wn As Window)
+        ' Otro libro activo: se toma la foto de sus pestañas para que OnUpdate no lo confunda con un renombrado
+        ActualizarEstadoPestañasActuales()
         ' The ribbon toggle reflects the pane of the window just activated. It is left unchanged
         ' for windows without a pane.
         Dim panelActual = ObtenerPanelDeVentanaActiva()
