@@ -139,7 +139,7 @@ Partial Public Class MiPanelControl
             Dim mailtoUrl As String = "mailto:?subject=" & asuntoCodificado & "&body=" & cuerpoCodificado
 
             ' Abrimos el cliente de correo predeterminado del sistema sin probar vía COM
-            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(mailtoUrl) With {.UseShellExecute = True})
+            Try : System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(mailtoUrl) With {.UseShellExecute = True}) : Catch : End Try
 
             ' Informamos al usuario de forma amigable mostrándole la ruta
             MessageBox.Show("Se ha abierto su cliente de correo predeterminado." & vbCrLf & vbCrLf & _
@@ -205,7 +205,7 @@ Partial Public Class MiPanelControl
             End While
 
             If hojasAdjuntas.Count = 0 Then
-                MessageBox.Show("El grupo '" & nombreGrupo & "' no contains ninguna hoja visible para exportar en este momento.", "MT Sheet Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("El grupo '" & nombreGrupo & "' no contiene ninguna hoja visible para exportar en este momento.", "MT Sheet Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' This early exit still passes through Finally, so screen updating, alerts and
                 ' reloading are turned back on.
                 Exit Sub
@@ -289,7 +289,7 @@ Partial Public Class MiPanelControl
             Dim mailtoUrl As String = "mailto:?subject=" & asuntoCodificado & "&body=" & cuerpoCodificado
 
             ' Abrimos el cliente de correo predeterminado del sistema sin probar vía COM
-            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(mailtoUrl) With {.UseShellExecute = True})
+            Try : System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(mailtoUrl) With {.UseShellExecute = True}) : Catch : End Try
 
             ' Informamos al usuario de forma amigable mostrándole la ruta del archivo generado
             MessageBox.Show("Outlook de escritorio no está disponible, se ha abierto su cliente de correo predeterminado." & vbCrLf & vbCrLf & _
