@@ -25,7 +25,11 @@ Module Funciones
     Public VersionCore As String = "1.5"
 
     'Ruta inicial para obtener información de la APP
-    Public RutaCoreData As String = My.Settings.ServidorLicencias & VersionCore & "/"
+    Public ReadOnly Property RutaCoreData As String
+        Get
+            Return My.Settings.ServidorLicencias & VersionCore & "/"
+        End Get
+    End Property
     Public GrupoTieneHojasVisibles As Boolean = False
     Public GrupoTieneHojasOcultas As Boolean = False
     'Almacena el identificador de la máquina en la que se usará el APP

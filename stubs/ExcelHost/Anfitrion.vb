@@ -23,9 +23,6 @@ Public Class Anfitrion
             If _servidor Is Nothing Then
                 _servidor = New ServidorLicencias()
                 ExcelAddIn1.My.Settings.ServidorLicencias = _servidor.Direccion
-                ' Mono inicia el módulo Funciones al compilar el primer método que lo nombra (en las pruebas,
-                ' antes de llegar aquí), así que RutaCoreData puede haber leído ya el ajuste anterior.
-                Funciones.RutaCoreData = _servidor.Direccion & Funciones.VersionCore & "/"
             End If
             Return _servidor
         End Get
