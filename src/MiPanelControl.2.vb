@@ -122,9 +122,8 @@ Partial Public Class MiPanelControl
     End Sub
     Private Sub Panel_Paint1(sender As Object, e As PaintEventArgs) Handles SplitContainer1.Paint
 
-        ' This refresh runs only while the theme differs from UltimotemaOfficeEstablecido, and
-        ' only Panel_Paint2 records that value. If Panel2 paints first after a theme change, the
-        ' icons here are not refreshed until the next change.
+        ' This refresh runs only while the theme differs from UltimotemaOfficeEstablecido, which
+        ' is recorded here once the refresh is done, whichever panel paints first.
         If ObtenerTemaOffice() <> UltimotemaOfficeEstablecido Then
             EstablecerColoresParaTemaParaUI()
             SuspendLayout()
@@ -143,6 +142,8 @@ Partial Public Class MiPanelControl
             ActualizarIconosEnArbolSeguntema()
             ResumeLayout(False)
             PerformLayout()
+            'Determinar que se ha actualizado el tema.
+            UltimotemaOfficeEstablecido = ObtenerTemaOffice()
         End If
 
     End Sub
@@ -164,8 +165,6 @@ Partial Public Class MiPanelControl
             End If
             ResumeLayout(False)
             PerformLayout()
-            'Determinar que se ha actualizado el tema.
-            UltimotemaOfficeEstablecido = ObtenerTemaOffice()
         End If
 
     End Sub

@@ -73,7 +73,7 @@ Partial Public Class MiPanelControl
         Dim lineIndentSelectedRight As Integer = 1
 
         ' Determinar alineación de texto
-        Dim textAlign As TextFormatFlags = TextFormatFlags.VerticalCenter
+        Dim textAlign As TextFormatFlags = TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine
         Dim nodeBounds As Rectangle = e.Bounds
 
         ' --- INICIO BLOQUE SOLICITADO (Extensión de fondo) ---
