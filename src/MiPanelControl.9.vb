@@ -461,7 +461,7 @@ Partial Public Class MiPanelControl
             If _ultimoAnchoContenedorProcesado = anchoActualControl Then Exit Sub
             _ultimoAnchoContenedorProcesado = anchoActualControl
             Dim limiteTotalMinimo As Integer = SplitContainer1.Panel1MinSize + SplitContainer1.Panel2MinSize
-            Dim dimensionTotalDisponible As Integer = If(SplitContainer1.Orientation = Orientation.Horizontal, SplitContainer1.Height, SplitContainer1.Width)
+            Dim dimensionTotalDisponible As Integer = If(SplitContainer1.Orientation = Orientation.Horizontal, SplitContainer1.Height, SplitContainer1.Width) - SplitContainer1.SplitterWidth
             ' The container is too small to satisfy both minimums, so the restore waits for a
             ' later size change.
             If dimensionTotalDisponible <= limiteTotalMinimo Then Exit Sub
