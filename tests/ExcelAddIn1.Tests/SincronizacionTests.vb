@@ -97,7 +97,7 @@ Public Class SincronizacionTests
         For Each n In {"Febrero", "Mar", "Ene"}
             hoja(n).Tab.Color = RGB(0, 0, 255)
         Next
-        Esperar(Function() Nodo(p, "Trimestre").ForeColor = Color.Blue)
+        Esperar(Function() Nodo(p, "Trimestre").ForeColor.ToArgb() = Color.Blue.ToArgb())
         Assert.Equal(Color.Blue.ToArgb(), Nodo(p, "Trimestre").ForeColor.ToArgb())
 
         ' Borrada: se purga de ___ConfigTree y del árbol tras la espera
