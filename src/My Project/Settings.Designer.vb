@@ -41,7 +41,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("300")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("460")>  _
         Public Property TaskPaneWidth() As Integer
             Get
                 Return CType(Me("TaskPaneWidth"),Integer)

@@ -53,6 +53,8 @@ Namespace Microsoft.Office.Tools
             Me.Control = control
             Me.Title = title
             Me.Window = window
+            ' Como en Office, el control se crea (y recibe Load) al añadir el panel, aún a su tamaño de diseño
+            control.CreateControl()
         End Sub
 
         Public Property Visible As Boolean
