@@ -117,9 +117,10 @@ Public Class HojasTests
             Assert.Equal({"Enero", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
             Elegir(p, "Trimestre\Enero", p.ItemEliminarHoja)
         End Using
-        Assert.True(Esperar(Function() Hijos(p, "Trimestre").SequenceEqual({"Febrero"})))
-        Assert.Equal({"Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
+        Assert.True(Esperar(Function() FilasConfig(Libro)(0).Length = 3))
         Assert.Equal({"Trimestre", Nothing, "Febrero"}, FilasConfig(Libro)(0))
+        Assert.Equal({"Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
+        Assert.Equal({"Febrero"}, Hijos(p, "Trimestre"))
 
         Hoja("Febrero").Visible = Excel.XlSheetVisibility.xlSheetHidden
         Using d As New Dialogos()
@@ -132,10 +133,14 @@ Public Class HojasTests
     <Fact>
     Public Sub S4_DuplicaJustoDetrasDeLaOriginalYEnSuGrupo()
         Dim p = Arrancar()
+        Libro.Sheets.Add()
+        Esperar(Function() Hijos(p).Contains("Hoja1"))
         Elegir(p, "Trimestre\Enero", p.ItemDuplicarHoja)
         Assert.True(Esperar(Function() Hijos(p, "Trimestre").SequenceEqual({"Enero", "Enero (2)", "Febrero"})))
-        Assert.Equal({"Enero", "Enero (2)", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
         Assert.Equal({"Trimestre", Nothing, "Enero", "Enero (2)", "Febrero"}, FilasConfig(Libro)(0))
+        Elegir(p, "Marzo", p.ItemDuplicarHojaSuelta)
+        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Trimestre", "Marzo", "Marzo (2)", "Hoja1"})))
+        Assert.Equal({"Enero", "Enero (2)", "Febrero", "Marzo", "Marzo (2)", "Hoja1"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
     End Sub
 
     <Fact>
