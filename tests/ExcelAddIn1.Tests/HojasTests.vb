@@ -17,7 +17,7 @@ Public Class HojasTests
 
     ''' <summary>Trimestre (Enero, Febrero) y Marzo suelta; Enero y Febrero con la pestaña roja.</summary>
     Private Function Arrancar() As MiPanelControl
-        Dim ruta = CrearLibro("Hojas", {"Enero", "Febrero", "Marzo"}, {"Trimestre", Nothing, "Enero", "Febrero"})
+        Dim ruta = CrearLibro("Hojas", {"Enero", "Febrero", "Marzo"}, {"Trimestre", "", "Enero", "Febrero"})
         Using wb As New XLWorkbook(ruta)
             wb.Worksheet("Enero").TabColor = XLColor.Red
             wb.Worksheet("Febrero").TabColor = XLColor.Red
@@ -38,12 +38,17 @@ Public Class HojasTests
         Return Libro.Sheets(nombre)
     End Function
 
+    ''' <summary>Lanza un evento del árbol (OnNodeMouseClick, OnKeyDown...) como lo haría el ratón o el teclado.</summary>
+    Private Shared Sub Lanzar(p As MiPanelControl, metodo As String, args As EventArgs)
+        GetType(TreeView).GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.TreeView1, {args})
+        Esperar(Function() False, 0.3)
+    End Sub
+
     ''' <summary>Clic derecho sobre el nodo, como el usuario: selecciona el nodo y abre su menú.</summary>
     Private Shared Function ClicDerecho(p As MiPanelControl, ruta As String) As ContextMenuStrip
         Dim n = If(ruta = "", p.TreeView1.Nodes(0), Nodo(p, ruta))
         Assert.NotNull(n)
-        Dim args As New TreeNodeMouseClickEventArgs(n, MouseButtons.Right, 1, 5, 5)
-        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.TreeView1, {args})
+        Lanzar(p, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(n, MouseButtons.Right, 1, 5, 5))
         Return p.TreeView1.ContextMenuStrip
     End Function
 
@@ -101,7 +106,8 @@ Public Class HojasTests
 
         Using d As New Dialogos(Escribir(New String("x"c, 32)), Dialogos.Pulsar("OK"), Escribir("febrero"), Dialogos.Pulsar("OK"))
             Elegir(p, "Marzo", p.ItemRenombrarHojaSuelta)
-            Elegir(p, "Marzo", p.ItemRenombrarHojaSuelta)
+            p.TreeView1.SelectedNode = Nodo(p, "Marzo")
+            Lanzar(p, "OnNodeMouseDoubleClick", New TreeNodeMouseClickEventArgs(p.TreeView1.SelectedNode, MouseButtons.Left, 2, 5, 5))
             Assert.Contains("31 caracteres", d.Vistos(1))
             Assert.Contains("ya existe", d.Vistos(3))
         End Using
@@ -113,7 +119,8 @@ Public Class HojasTests
     Public Sub S3_EliminaTrasConfirmarYRechazaLaUltimaVisible()
         Dim p = Arrancar()
         Using d As New Dialogos(Dialogos.Pulsar("No"), Dialogos.Pulsar("Yes"))
-            Elegir(p, "Trimestre\Enero", p.ItemEliminarHoja)
+            p.TreeView1.SelectedNode = Nodo(p, "Trimestre\Enero")
+            Lanzar(p, "OnKeyDown", New KeyEventArgs(Keys.Delete))
             Assert.Equal({"Enero", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
             Elegir(p, "Trimestre\Enero", p.ItemEliminarHoja)
         End Using
