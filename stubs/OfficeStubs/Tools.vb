@@ -53,8 +53,11 @@ Namespace Microsoft.Office.Tools
             Me.Control = control
             Me.Title = title
             Me.Window = window
-            ' Como en Office, el control se crea (y recibe Load) al añadir el panel, aún a su tamaño de diseño
-            control.CreateControl()
+        End Sub
+
+        ' Como en Office, el control se carga (Load) a su tamaño de diseño y después toma el del panel
+        Private Sub Aplicar(cambio As Action)
+            If Control.Created Then cambio() Else AddHandler Control.Load, Sub() cambio()
         End Sub
 
         Public Property Visible As Boolean
@@ -84,7 +87,7 @@ Namespace Microsoft.Office.Tools
                 Return Control.Width
             End Get
             Set(value As Integer)
-                Control.Width = value
+                Aplicar(Sub() Control.Width = value)
             End Set
         End Property
 
@@ -93,7 +96,7 @@ Namespace Microsoft.Office.Tools
                 Return Control.Height
             End Get
             Set(value As Integer)
-                Control.Height = value
+                Aplicar(Sub() Control.Height = value)
             End Set
         End Property
     End Class
