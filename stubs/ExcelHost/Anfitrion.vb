@@ -37,7 +37,12 @@ Public Class Anfitrion
         host.Complemento.Application = xl
         Globals.ThisAddIn = host.Complemento
         Globals.Ribbons.MiRibbon = host.Cinta
-        AddHandler host.Complemento.CustomTaskPanes.PanelAgregado, Sub(p) host.Sincronizar()
+        ' Como Excel, el panel se muestra, oculta o ancla en cuanto el complemento lo pide
+        AddHandler host.Complemento.CustomTaskPanes.PanelAgregado, Sub(p)
+                                                                      AddHandler p.VisibleChanged, Sub() host.Sincronizar()
+                                                                      AddHandler p.DockPositionChanged, Sub() host.Sincronizar()
+                                                                      host.Sincronizar()
+                                                                  End Sub
         host.Complemento.DispararStartup()
         For Each archivo In archivos.Skip(1)
             xl.Workbooks.Open(IO.Path.GetFullPath(archivo))

@@ -15,6 +15,12 @@ Public Module Entorno
     Sub New()
         IO.Directory.CreateDirectory(Carpeta)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(Carpeta, "datos"))
+        ' Ajustes por defecto en cada ejecución, aunque algo los haya leído antes de llegar aquí
+        ExcelAddIn1.My.Settings.Reset()
+    End Sub
+
+    ' Asegura el entorno (carpeta y ajustes) antes de que una prueba lea un ajuste
+    Public Sub Preparar()
     End Sub
 
     ''' <summary>Escribe un .xlsx con las hojas dadas y, si hay filas, una ___ConfigTree muy oculta con ellas.</summary>
@@ -43,7 +49,8 @@ Public Module Entorno
         ExcelAddIn1.Funciones.CtrlActivados = licenciado
         ExcelAddIn1.Funciones.VersionEntregaAPP = If(licenciado, "3", "-1")
         Dim host = Anfitrion.Arrancar(libros)
-        Esperar(Function() True)
+        ' Como un usuario, que no actúa hasta que Excel termina de arrancar (OnUpdate y recargas pendientes)
+        Esperar(Function() False, 0.5)
         Return host
     End Function
 

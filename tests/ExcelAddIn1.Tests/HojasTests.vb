@@ -54,6 +54,8 @@ Public Class HojasTests
 
     ''' <summary>Abre el menú del nodo y pulsa el elemento.</summary>
     Private Shared Sub Elegir(p As MiPanelControl, ruta As String, item As ToolStripMenuItem)
+        ' Como el usuario, se actúa cuando Excel y el panel han terminado de refrescarse
+        Esperar(Function() False, 0.3)
         Dim menu = ClicDerecho(p, ruta)
         item.PerformClick()
         menu?.Close()
@@ -155,7 +157,7 @@ Public Class HojasTests
         Dim p = Arrancar()
         Elegir(p, "Marzo", p.ItemOcultarHojaSuelta)
         Assert.Equal(Excel.XlSheetVisibility.xlSheetHidden, Hoja("Marzo").Visible)
-        Assert.Equal({"Trimestre"}, Hijos(p))
+        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Trimestre"})))
 
         Elegir(p, "", p.ItemMostrarHojasEnArbol)
         Elegir(p, "Marzo", p.ItemHacerVisibleHojaSuelta)

@@ -10,6 +10,10 @@ Public Class LibrosTests
     Private ReadOnly ajustes As String() = {ExcelAddIn1.My.Settings.DlgExportarOpcionesDef, ExcelAddIn1.My.Settings.DlgExportarOpcionesSepHojasDef}
     Private ReadOnly temporales As New List(Of String)
 
+    Shared Sub New()
+        Preparar()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         host?.Cerrar()
         ExcelAddIn1.My.Settings.DlgExportarOpcionesDef = ajustes(0)

@@ -12,6 +12,7 @@ Public Class SincronizacionTests
     Private ReadOnly guardados As Object()
 
     Public Sub New()
+        Preparar()
         guardados = ajustes.Select(Function(a) ExcelAddIn1.My.Settings(a)).ToArray()
     End Sub
 
@@ -195,6 +196,7 @@ Public Class SincronizacionTests
     <Fact>
     Public Sub O6_ElMenuRaizHabilitaSusElementosSegunLicenciaYPortapapeles()
         Dim libro = CrearLibro("Menu", {"Enero", "Febrero"}, {"Grupo", "", "Enero"})
+        ExcelAddIn1.MiPanelControl.PortapapelesMTSM = Nothing
         host = Arrancar(False, libro)
         Dim p = Panel(host)
         ClicDerecho(p, p.TreeView1.Nodes(0))
