@@ -73,6 +73,15 @@ Public Class FrmMostrarGruposOcultos
 
             ' --- Lógica de Mostrado Simplificada ---
             Dim ultimaFila As Integer = xWsTree.Cells(xWsTree.Rows.Count, 1).End(XlDirection.xlUp).Row
+            ' La bandera la deja el menú del último grupo abierto: aquí se calcula con las hojas de los grupos elegidos
+            Funciones.GrupoTieneHojasOcultas = False
+            For j As Integer = 1 To ultimaFila
+                Dim c As Integer = 3
+                Do While LstGruposOcultos.SelectedItems.Contains(CStr(xWsTree.Cells(j, 1).Value)) AndAlso Not String.IsNullOrEmpty(CStr(xWsTree.Cells(j, c).Value))
+                    If ExisteHojaFisica(CStr(xWsTree.Cells(j, c).Value)) AndAlso CType(xWBk.Sheets(CStr(xWsTree.Cells(j, c).Value)), Worksheet).Visible = XlSheetVisibility.xlSheetHidden Then Funciones.GrupoTieneHojasOcultas = True
+                    c += 1
+                Loop
+            Next
             ' Asked once for all selected groups, before any row is changed.
             If Funciones.GrupoTieneHojasOcultas Then
                 xResult = MessageBox.Show("¿Desea que las hojas ocultas contenidas dentro de los grupos seleccionados también se vuelvan visibles?",
