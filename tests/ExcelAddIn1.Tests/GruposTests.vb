@@ -7,7 +7,7 @@ Public Class GruposTests
     Implements IDisposable
 
     Private host As ExcelHost.Anfitrion
-    Private ReadOnly datos As String = Carpeta ' los ajustes se leen ya en la carpeta temporal de las pruebas
+    Private ReadOnly carpetaDeAjustes As String = Carpeta ' los ajustes se leen ya en la carpeta temporal de las pruebas
     Private ReadOnly ocultasAntes As Boolean = ExcelAddIn1.My.Settings.MostrarHojasOcultas
     Private ReadOnly grupoAntes As String = ExcelAddIn1.My.Settings.DlgSeleccionarGrupoOptDef
 
@@ -315,25 +315,22 @@ Public Class GruposTests
         Dim p = Abrir({"Enero", "Febrero", "Marzo", "Suelta", "Otra"}, {Fila(False, "Uno", "", "Enero", "Febrero"), Fila(False, "Dos", "", "Marzo")})
         Menu(p, "", p.ItemExpandirTodo)
         Soltar(p, "Suelta", "Dos")
+        Assert.Equal({"Marzo", "Suelta"}, Grupo(1))
+        Assert.True(Esperar(Function() Hijos(p, "Dos").SequenceEqual({"Marzo", "Suelta"})))
         Soltar(p, "Dos\Suelta", "")
+        Assert.Equal({"Marzo"}, Grupo(1))
+        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Suelta", "Otra"})))
         Soltar(p, "Suelta", "Uno\Febrero")
         Assert.Equal({"Enero", "Suelta", "Febrero"}, Grupo(0))
         Assert.Equal({"Enero", "Suelta", "Febrero", "Marzo", "Otra"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p, "Uno").SequenceEqual({"Enero", "Suelta", "Febrero"})))
-        Soltar(p, "Uno\Enero", "Dos")
-        Assert.Equal({"Marzo", "Enero"}, Grupo(1))
-        Assert.Equal({"Suelta", "Febrero", "Marzo", "Enero", "Otra"}, Tabs())
-        Soltar(p, "Dos\Marzo", "")
-        Assert.Equal({"Enero"}, Grupo(1))
-        Assert.Equal({"Suelta", "Febrero", "Enero", "Marzo", "Otra"}, Tabs())
-        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Marzo", "Otra"})))
-        Soltar(p, "Uno\Suelta", "Marzo", arriba:=False)
-        Assert.Equal({"Febrero"}, Grupo(0))
-        Assert.Equal({"Febrero", "Enero", "Marzo", "Suelta", "Otra"}, Tabs())
-        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Marzo", "Suelta", "Otra"})))
+        Soltar(p, "Uno\Suelta", "Otra", arriba:=False)
+        Assert.Equal({"Enero", "Febrero"}, Grupo(0))
+        Assert.Equal({"Enero", "Febrero", "Marzo", "Otra", "Suelta"}, Tabs())
+        Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Otra", "Suelta"})))
         Soltar(p, "Dos", "Uno")
         Assert.Equal({"Dos", "Uno"}, FilasConfig(Libro).Select(Function(f) f(0)))
-        Assert.Equal({"Enero", "Febrero", "Marzo", "Suelta", "Otra"}, Tabs())
+        Assert.Equal({"Marzo", "Enero", "Febrero", "Otra", "Suelta"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p).Take(2).SequenceEqual({"Dos", "Uno"})))
     End Sub
 End Class
