@@ -106,6 +106,17 @@ Public Module Entorno
         Return hallado
     End Function
 
+    ''' <summary>Lanza un evento protegido del árbol (OnNodeMouseClick, OnKeyDown, OnDragDrop...) como el ratón o el teclado.</summary>
+    Public Sub Lanzar(arbol As TreeView, metodo As String, args As EventArgs)
+        arbol.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(arbol, {args})
+    End Sub
+
+    ''' <summary>Clic sobre el nodo de la ruta ("" la raíz) como lo da el ratón.</summary>
+    Public Sub Clic(p As ExcelAddIn1.MiPanelControl, ruta As String, boton As MouseButtons)
+        Dim n = If(ruta = "", p.TreeView1.Nodes(0), Nodo(p, ruta))
+        Lanzar(p.TreeView1, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(n, boton, 1, n.Bounds.X + 2, n.Bounds.Y + 2))
+    End Sub
+
     ''' <summary>Los textos de los hijos de un nodo (o de la raíz).</summary>
     Public Function Hijos(p As ExcelAddIn1.MiPanelControl, Optional ruta As String = "") As String()
         Dim n = If(ruta = "", p.TreeView1.Nodes(0), Nodo(p, ruta))

@@ -64,16 +64,6 @@ Public Class GruposTests
         Return FilasConfig(Libro)(n).Skip(2).ToArray()
     End Function
 
-    Private Shared Sub Lanzar(arbol As TreeView, metodo As String, args As EventArgs)
-        arbol.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(arbol, {args})
-    End Sub
-
-    ''' <summary>Clic sobre el nodo de la ruta ("" la raíz) como lo da el ratón.</summary>
-    Private Shared Sub Clic(p As ExcelAddIn1.MiPanelControl, ruta As String, boton As MouseButtons)
-        Dim n = If(ruta = "", p.TreeView1.Nodes(0), Nodo(p, ruta))
-        Lanzar(p.TreeView1, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(n, boton, 1, n.Bounds.X + 2, n.Bounds.Y + 2))
-    End Sub
-
     ''' <summary>Hace la acción con sus diálogos contestados en orden y devuelve los textos vistos. Cada acción lleva
     ''' su Dialogos porque un diálogo que se reutiliza (ColorDialog) es cada vez el mismo formulario.</summary>
     Private Shared Function Responder(accion As Action, ParamArray respuestas As Action(Of Form)()) As List(Of String)

@@ -40,15 +40,14 @@ Public Class HojasTests
 
     ''' <summary>Lanza un evento del árbol (OnNodeMouseClick, OnKeyDown...) como lo haría el ratón o el teclado.</summary>
     Private Shared Sub Lanzar(p As MiPanelControl, metodo As String, args As EventArgs)
-        GetType(TreeView).GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.TreeView1, {args})
+        Entorno.Lanzar(p.TreeView1, metodo, args)
         Esperar(Function() False, 0.3)
     End Sub
 
     ''' <summary>Clic derecho sobre el nodo, como el usuario: selecciona el nodo y abre su menú.</summary>
     Private Shared Function ClicDerecho(p As MiPanelControl, ruta As String) As ContextMenuStrip
-        Dim n = If(ruta = "", p.TreeView1.Nodes(0), Nodo(p, ruta))
-        Assert.NotNull(n)
-        Lanzar(p, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(n, MouseButtons.Right, 1, 5, 5))
+        Clic(p, ruta, MouseButtons.Right)
+        Esperar(Function() False, 0.3)
         Return p.TreeView1.ContextMenuStrip
     End Function
 

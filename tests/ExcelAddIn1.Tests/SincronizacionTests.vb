@@ -31,12 +31,6 @@ Public Class SincronizacionTests
         Return FilasConfig(wb)(0).Skip(2).ToArray()
     End Function
 
-    ''' <summary>Clic derecho del usuario sobre un nodo, por el mismo camino que el ratón.</summary>
-    Private Shared Sub ClicDerecho(p As ExcelAddIn1.MiPanelControl, n As TreeNode)
-        Dim metodo = GetType(TreeView).GetMethod("OnNodeMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        metodo.Invoke(p.TreeView1, {New TreeNodeMouseClickEventArgs(n, MouseButtons.Right, 1, n.Bounds.X, n.Bounds.Y)})
-    End Sub
-
     <Fact>
     Public Sub H3_LaGeometriaDelPanelSeGuardaAlCambiarYLaUsaElPanelSiguiente()
         host = Arrancar(False, CrearLibro("Geo1", {"Hoja1"}))
@@ -199,7 +193,7 @@ Public Class SincronizacionTests
         ExcelAddIn1.MiPanelControl.PortapapelesMTSM = Nothing
         host = Arrancar(False, libro)
         Dim p = Panel(host)
-        ClicDerecho(p, p.TreeView1.Nodes(0))
+        Clic(p, "", MouseButtons.Right)
         Assert.True(p.MenuRaiz.Visible)
         Assert.False(p.ItemCrearGrupoRaiz.Enabled)
         Assert.False(p.ItemImportarEnRaiz.Enabled)
@@ -210,7 +204,7 @@ Public Class SincronizacionTests
 
         host = Arrancar(True, libro)
         p = Panel(host)
-        ClicDerecho(p, p.TreeView1.Nodes(0))
+        Clic(p, "", MouseButtons.Right)
         Assert.True(p.ItemCrearGrupoRaiz.Enabled)
         Assert.True(p.ItemImportarEnRaiz.Enabled)
         Assert.True(p.ItemEliminarTodasLasCarpetas.Enabled)
@@ -218,7 +212,7 @@ Public Class SincronizacionTests
         p.MenuRaiz.Close()
         p.TreeView1.SelectedNode = Nodo(p, "Febrero")
         p.ItemCopiarHojaSuelta.PerformClick()
-        ClicDerecho(p, p.TreeView1.Nodes(0))
+        Clic(p, "", MouseButtons.Right)
         Assert.True(p.ItemPegarEnRaiz.Enabled)
         p.MenuRaiz.Close()
     End Sub
