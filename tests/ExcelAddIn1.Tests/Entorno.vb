@@ -17,6 +17,9 @@ Public Module Entorno
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(Carpeta, "datos"))
         ' Ajustes por defecto en cada ejecución, aunque algo los haya leído antes de llegar aquí
         ExcelAddIn1.My.Settings.Reset()
+        ' El cuadro de archivo de Mono empieza en la última carpeta guardada en ~/.mono/mwf_config; si ya no existe,
+        ' empieza en Desktop://, donde escribir una ruta completa lo cuelga: que empiece en la carpeta de las pruebas
+        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, {"FileDialog", "LastFolder", Carpeta})
     End Sub
 
     ' Asegura el entorno (carpeta y ajustes) antes de que una prueba lea un ajuste
