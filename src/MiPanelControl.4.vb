@@ -224,6 +224,7 @@ Partial Public Class MiPanelControl
                 End If
 
                 Task.Delay(50).ContinueWith(New Action(Of Task)(Sub(tarea)
+                                                                    Me.Invoke(New MethodInvoker(Sub() CargarHojasEnArbol(nombreHojaRecibida)))
                                                                 End Sub))
                 Exit Sub
             End If
@@ -312,6 +313,7 @@ Partial Public Class MiPanelControl
             Funciones.RecargarHojasOnClic = True
 
             Task.Delay(50).ContinueWith(New Action(Of Task)(Sub(tarea)
+                                                                Me.Invoke(New MethodInvoker(Sub() CargarHojasEnArbol(nombreHojaRecibida)))
                                                             End Sub))
 
 

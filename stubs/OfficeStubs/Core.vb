@@ -31,12 +31,11 @@ Namespace Microsoft.Office.Core
             End Get
         End Property
 
-        ' El sustituto de Excel llama aquí al terminar un cambio de hojas: OnUpdate al momento y otra vez cuando la
-        ' interfaz queda libre, como Excel. Un cambio hecho dentro de un manejador de OnUpdate no lo vuelve a lanzar,
-        ' y sus excepciones no llegan a quien hizo el cambio
+        ' El sustituto de Excel llama aquí al terminar un cambio de hojas: OnUpdate se lanza cuando la interfaz queda
+        ' libre, como Excel, que no lo lanza mientras corre el código del complemento. Un cambio hecho dentro de un
+        ' manejador de OnUpdate no lo vuelve a lanzar, y sus excepciones no llegan a quien hizo el cambio
         Friend Sub LanzarOnUpdate()
             If enOnUpdate Then Return
-            Lanzar()
             ProgramarRefresco()
         End Sub
 

@@ -290,6 +290,7 @@ Public Class GruposTests
         p.ColorDialog1.Color = Color.Blue
         Menu(p, "Uno", p.ItemEstablecerColor)
         Assert.Equal({azul, azul, False}, Colores("Enero", "Febrero", "Marzo"))
+        Assert.True(Esperar(Function() Nodo(p, "Uno").ForeColor.ToArgb() = Color.Blue.ToArgb()))
         Menu(p, "Dos", p.ItemEstablecerColor)
         Menu(p, "Uno", p.ItemQuitarColor)
         Assert.Equal({False, False, azul}, Colores("Enero", "Febrero", "Marzo"))
