@@ -317,8 +317,6 @@ Partial Public Class MiPanelControl
             hojaOriginal.Copy(After:=hojaOriginal)
             Dim hojaNueva = DirectCast(libroActual.ActiveSheet, Excel.Worksheet)
             Dim nombreNuevo As String = hojaNueva.Name
-            ' WorkbookNewSheet lleva la copia al final: se devuelve detrás de la original
-            hojaNueva.Move(After:=hojaOriginal)
 
             ' Si la hoja original está en un grupo, la copia se registra en el mismo grupo.
             Dim nombreGrupo As String = ""

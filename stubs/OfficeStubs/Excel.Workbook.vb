@@ -216,9 +216,6 @@ Namespace Microsoft.Office.Interop.Excel
                               app.MarcarCambio()
                               If app.ActiveWorkbook IsNot destino Then destino.Activate()
                               copias(0).Activar()
-                              For Each copia In copias
-                                  app.EvNuevaHoja(destino, copia)
-                              Next
                           End Sub)
         End Sub
     End Class

@@ -94,12 +94,18 @@ Public Class LibrosTests
     <Fact>
     Public Sub W2_UnaHojaSoltadaDesdeOtroLibroSeCopiaEnElGrupoYLaPosicion()
         Dim p = ArrancarDosLibros()
-        Soltar(p(1), Nodo(p(1), "Zona"), "Origen.xlsx|Resumen", False)
-        Assert.True(Esperar(Function() Hijos(p(1), "Zona").Contains("Resumen")))
+        ' Mitad de arriba de una hoja suelta: delante de ella y suelta
+        Soltar(p(1), Nodo(p(1), "Datos"), "Origen.xlsx|Resumen", True)
+        Assert.True(Esperar(Function() Hijos(p(1)).Contains("Resumen")))
+        Assert.Equal({"Zona", "Resumen", "Datos"}, Hijos(p(1)))
+        ' Mitad de abajo de una hoja del grupo: detrás de ella en el grupo; sobre el grupo: al final del grupo
         Nodo(p(1), "Zona").Expand()
-        Soltar(p(1), Nodo(p(1), "Zona\Sur"), "Origen.xlsx|Datos", True)
+        Soltar(p(1), Nodo(p(1), "Zona\Norte"), "Origen.xlsx|Datos", False)
+        Assert.True(Esperar(Function() Hijos(p(1), "Zona").Length = 3))
+        Soltar(p(1), Nodo(p(1), "Zona"), "Origen.xlsx|Resumen", False)
         Assert.True(Esperar(Function() Hijos(p(1), "Zona").Length = 4))
-        Assert.Equal({"Zona", Nothing, "Norte", "Datos (1)", "Sur", "Resumen"}, FilasConfig(Libro("Destino"))(0))
+        Assert.Equal({"Zona", Nothing, "Norte", "Datos (1)", "Sur", "Resumen (1)"}, FilasConfig(Libro("Destino"))(0))
+        Assert.Equal({"Norte", "Datos (1)", "Sur", "Resumen (1)", "Resumen", "Datos"}, Pestanas(Libro("Destino")).Where(Function(n) n <> "___ConfigTree"))
 
         ' Una hoja del mismo libro no se copia por esta vía
         Dim antes = Pestanas(Libro("Destino"))

@@ -66,14 +66,14 @@ Public Class SincronizacionTests
         Dim wb As Excel.Workbook = host.Excel.Workbooks(1)
         Dim hoja = Function(n As String) DirectCast(wb.Sheets(n), Excel.Worksheet)
 
-        ' Nueva y duplicada: al final y sin color, sueltas en el árbol
+        ' Nueva: al final y sin color; duplicada: donde la puso Excel y con su color; ambas sueltas en el árbol
         hoja("Febrero").Tab.Color = RGB(255, 0, 0)
         wb.Sheets.Add(Before:=hoja("Enero"))
         hoja("Febrero").Copy(After:=hoja("Enero"))
         Esperar(Function() Hijos(p).Contains("Febrero (2)"))
-        Assert.Equal({"Enero", "Febrero", "Marzo", "Abril", "Hoja1", "Febrero (2)"}, Pestanas(wb).Where(Function(n) n <> "___ConfigTree"))
-        Assert.Equal(False, hoja("Febrero (2)").Tab.Color)
-        Assert.Equal({"Trimestre", "Abril", "Hoja1", "Febrero (2)"}, Hijos(p))
+        Assert.Equal({"Enero", "Febrero (2)", "Febrero", "Marzo", "Abril", "Hoja1"}, Pestanas(wb).Where(Function(n) n <> "___ConfigTree"))
+        Assert.Equal(RGB(255, 0, 0), hoja("Febrero (2)").Tab.Color)
+        Assert.Equal({"Trimestre", "Febrero (2)", "Abril", "Hoja1"}, Hijos(p))
 
         ' Renombrada: activa y no activa
         hoja("Marzo").Name = "Mar"
