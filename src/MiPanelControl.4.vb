@@ -338,6 +338,8 @@ Partial Public Class MiPanelControl
             ' 1. Copiamos en memoria todas las filas de grupos (nombre, descripción y hojas)
             Dim filas As New List(Of List(Of Object))
             Dim filaArrastrada As List(Of Object) = Nothing
+            ' Columna 100: estado oculto del grupo, que se conserva al reescribir
+            Dim estadoOcultoPorGrupo As New Dictionary(Of String, Object)
 
             For r As Integer = 1 To filaMax
                 Dim celdasFila As New List(Of Object)
@@ -350,6 +352,7 @@ Partial Public Class MiPanelControl
                     c += 1
                 End While
                 filas.Add(celdasFila)
+                If hojaConfig.Cells(r, 100).Value IsNot Nothing Then estadoOcultoPorGrupo(CStr(celdasFila(0))) = hojaConfig.Cells(r, 100).Value
 
                 If celdasFila.Count > 0 AndAlso CStr(celdasFila(0)) = nombreGrupoArrastrado Then
                     filaArrastrada = celdasFila
@@ -401,6 +404,7 @@ Partial Public Class MiPanelControl
                         End If
                     End If
                 Next
+                If estadoOcultoPorGrupo.ContainsKey(CStr(celdas(0))) Then hojaConfig.Cells(fila, 100).Value = estadoOcultoPorGrupo(CStr(celdas(0)))
                 fila += 1
             Next
 
@@ -425,6 +429,8 @@ Partial Public Class MiPanelControl
             ' 1. CAPTURAR LOS GRUPOS Y LAS DESCRIPCIONES EXISTENTES
             Dim filaMax As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Microsoft.Office.Interop.Excel.XlDirection.xlUp).Row
             Dim diccionarioGrupos As New Dictionary(Of String, Tuple(Of String, List(Of String)))
+            ' Columna 100: estado oculto del grupo, que se conserva al reescribir
+            Dim estadoOcultoPorGrupo As New Dictionary(Of String, Object)
 
             For r As Integer = 1 To filaMax
                 ' Rows with an empty column A are skipped, so they disappear when the sheet is
@@ -451,6 +457,7 @@ Partial Public Class MiPanelControl
                     ' A repeated group name in column A makes Add throw. This happens before
                     ' anything is cleared, so the sheet is left unchanged.
                     diccionarioGrupos.Add(nombreGrupo, Tuple.Create(descGrupo, hojasDelGrupo))
+                    If hojaConfig.Cells(r, 100).Value IsNot Nothing Then estadoOcultoPorGrupo(nombreGrupo) = hojaConfig.Cells(r, 100).Value
                 End If
             Next
 
@@ -508,6 +515,7 @@ Partial Public Class MiPanelControl
                     hojaConfig.Cells(fila, colGrp).Value = nombreH
                     colGrp += 1
                 Next
+                If estadoOcultoPorGrupo.ContainsKey(nombreGrupoIt) Then hojaConfig.Cells(fila, 100).Value = estadoOcultoPorGrupo(nombreGrupoIt)
 
                 fila += 1
             Next

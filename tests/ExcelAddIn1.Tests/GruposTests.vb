@@ -303,11 +303,14 @@ Public Class GruposTests
 
     <Fact>
     Public Sub G10_ArrastrarHojasYGruposDentroDelPanel()
-        Dim p = Abrir({"Enero", "Febrero", "Marzo", "Suelta", "Otra"}, {Fila(False, "Uno", "", "Enero", "Febrero"), Fila(False, "Dos", "", "Marzo")})
+        Dim p = Abrir({"Enero", "Febrero", "Marzo", "Suelta", "Otra"}, {Fila(False, "Uno", "", "Enero", "Febrero"), Fila(False, "Dos", "", "Marzo"), Fila(True, "Tres")})
         Menu(p, "", p.ItemExpandirTodo)
         Soltar(p, "Suelta", "Dos")
         Assert.Equal({"Marzo", "Suelta"}, Grupo(1))
         Assert.True(Esperar(Function() Hijos(p, "Dos").SequenceEqual({"Marzo", "Suelta"})))
+        ' El grupo oculto sigue oculto tras reescribirse ___ConfigTree
+        Assert.Equal("1", CStr(Hoja("___ConfigTree").Cells(3, 100).Value))
+        Assert.DoesNotContain("Tres", Hijos(p))
         Soltar(p, "Dos\Suelta", "")
         Assert.Equal({"Marzo"}, Grupo(1))
         Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Suelta", "Otra"})))
@@ -320,8 +323,10 @@ Public Class GruposTests
         Assert.Equal({"Enero", "Febrero", "Marzo", "Otra", "Suelta"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Otra", "Suelta"})))
         Soltar(p, "Dos", "Uno")
-        Assert.Equal({"Dos", "Uno"}, FilasConfig(Libro).Select(Function(f) f(0)))
+        Assert.Equal({"Dos", "Uno", "Tres"}, FilasConfig(Libro).Select(Function(f) f(0)))
+        Assert.Equal("1", CStr(Hoja("___ConfigTree").Cells(3, 100).Value))
         Assert.Equal({"Marzo", "Enero", "Febrero", "Otra", "Suelta"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p).Take(2).SequenceEqual({"Dos", "Uno"})))
+        Assert.DoesNotContain("Tres", Hijos(p))
     End Sub
 End Class
