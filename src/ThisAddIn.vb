@@ -35,6 +35,13 @@ Partial Public Class ThisAddIn
         AddHandler Application.SheetDeactivate, AddressOf Application_SheetDeactivate
         AddHandler Application.SheetActivate, AddressOf Application_SheetActivate
 
+        ' Identificador de la máquina (sin WMI, como en Mono, queda vacío) y conexión, antes del primer panel
+        Try
+            CodMaqStr = GetNSDrSys()
+        Catch ex As Exception
+            Debug.WriteLine("No se pudo leer el identificador de la máquina: " & ex.Message)
+        End Try
+        ConexionInternet = TieneInternet()
 
         'AGREGAR PANELES INICIALES SI SE ABRA EXCEL DIRECTAMENTE
         Dim wnInicial As Window = Application.ActiveWindow
@@ -627,7 +634,7 @@ Partial Public Class ThisAddIn
     Public Function TieneInternet() As Boolean
         Try
             ' Any exception, such as a failed name lookup, is reported as no connection.
-            Return My.Computer.Network.Ping("www.sitio-ejemplo.example")
+            Return My.Computer.Network.Ping(My.Settings.ServidorConexionInternet)
         Catch
             Return False
         End Try

@@ -218,6 +218,18 @@ Namespace My
                 Me("ServidorLicencias") = value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("www.sitio-ejemplo.example")>  _
+        Public Property ServidorConexionInternet() As String
+            Get
+                Return CType(Me("ServidorConexionInternet"),String)
+            End Get
+            Set
+                Me("ServidorConexionInternet") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

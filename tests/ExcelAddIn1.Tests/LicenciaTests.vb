@@ -6,10 +6,11 @@ Public Class LicenciaTests
     Implements IDisposable
 
     Private host As ExcelHost.Anfitrion
+    Private ReadOnly servidorConexionAntes As String = ExcelAddIn1.My.Settings.ServidorConexionInternet
 
     Public Sub Dispose() Implements IDisposable.Dispose
         host?.Cerrar()
-        Funciones.ConexionInternet = False
+        ExcelAddIn1.My.Settings.ServidorConexionInternet = servidorConexionAntes
     End Sub
 
     Private Shared Function Servidor() As ServidorLicencias
@@ -83,8 +84,15 @@ Public Class LicenciaTests
 
     <Fact>
     Public Sub L4_TransferirLaLicenciaMuestraElRechazoDelServidor()
-        Funciones.ConexionInternet = True
-        host = Arrancar(True, CrearLibro("Transferir", {"Hoja1"}))
+        ' Con el servidor de conexión por defecto (esta máquina no tiene internet) no se ofrece la transferencia
+        Dim libro = CrearLibro("Transferir", {"Hoja1"})
+        host = Arrancar(True, libro)
+        Assert.False(Funciones.ConexionInternet)
+        Assert.False(Panel(host).BtnTransferirLic.Visible)
+        host.Cerrar()
+
+        ExcelAddIn1.My.Settings.ServidorConexionInternet = "127.0.0.1"
+        host = Arrancar(True, libro)
         Dim p = Panel(host)
         Assert.True(p.BtnTransferirLic.Visible)
         Dim antes = Pedidas("sm_ver_trans_lic.php")
