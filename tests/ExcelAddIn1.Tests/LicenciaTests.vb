@@ -8,6 +8,11 @@ Public Class LicenciaTests
     Private host As ExcelHost.Anfitrion
     Private ReadOnly servidorConexionAntes As String = ExcelAddIn1.My.Settings.ServidorConexionInternet
 
+    ' Los ajustes se leen ya en la carpeta temporal de las pruebas, no en la del usuario
+    Shared Sub New()
+        Preparar()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         host?.Cerrar()
         ExcelAddIn1.My.Settings.ServidorConexionInternet = servidorConexionAntes
