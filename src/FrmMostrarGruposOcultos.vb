@@ -76,10 +76,13 @@ Public Class FrmMostrarGruposOcultos
             ' La bandera la deja el menú del último grupo abierto: aquí se calcula con las hojas de los grupos elegidos
             Funciones.GrupoTieneHojasOcultas = False
             For j As Integer = 1 To ultimaFila
+                If Not LstGruposOcultos.SelectedItems.Contains(CStr(xWsTree.Cells(j, 1).Value)) Then Continue For
                 Dim c As Integer = 3
-                Do While LstGruposOcultos.SelectedItems.Contains(CStr(xWsTree.Cells(j, 1).Value)) AndAlso Not String.IsNullOrEmpty(CStr(xWsTree.Cells(j, c).Value))
-                    If ExisteHojaFisica(CStr(xWsTree.Cells(j, c).Value)) AndAlso CType(xWBk.Sheets(CStr(xWsTree.Cells(j, c).Value)), Worksheet).Visible = XlSheetVisibility.xlSheetHidden Then Funciones.GrupoTieneHojasOcultas = True
+                Dim hojaDelGrupo As String = CStr(xWsTree.Cells(j, c).Value)
+                Do While Not String.IsNullOrEmpty(hojaDelGrupo)
+                    If ExisteHojaFisica(hojaDelGrupo) AndAlso CType(xWBk.Sheets(hojaDelGrupo), Worksheet).Visible = XlSheetVisibility.xlSheetHidden Then Funciones.GrupoTieneHojasOcultas = True
                     c += 1
+                    hojaDelGrupo = CStr(xWsTree.Cells(j, c).Value)
                 Loop
             Next
             ' Asked once for all selected groups, before any row is changed.

@@ -338,7 +338,7 @@ Partial Public Class MiPanelControl
             ' 1. Copiamos en memoria todas las filas de grupos (nombre, descripción y hojas)
             Dim filas As New List(Of List(Of Object))
             Dim filaArrastrada As List(Of Object) = Nothing
-            ' Columna 100: estado oculto del grupo, que se conserva al reescribir
+            ' Estado oculto de cada grupo (columna de control), que se conserva al reescribir
             Dim estadoOcultoPorGrupo As New Dictionary(Of String, Object)
 
             For r As Integer = 1 To filaMax
@@ -352,7 +352,8 @@ Partial Public Class MiPanelControl
                     c += 1
                 End While
                 filas.Add(celdasFila)
-                If hojaConfig.Cells(r, 100).Value IsNot Nothing Then estadoOcultoPorGrupo(CStr(celdasFila(0))) = hojaConfig.Cells(r, 100).Value
+                Dim estadoOculto = hojaConfig.Cells(r, COLUMNA_CONTROL_VISIBILIDAD).Value
+                If estadoOculto IsNot Nothing Then estadoOcultoPorGrupo(CStr(celdasFila(0))) = estadoOculto
 
                 If celdasFila.Count > 0 AndAlso CStr(celdasFila(0)) = nombreGrupoArrastrado Then
                     filaArrastrada = celdasFila
@@ -404,7 +405,7 @@ Partial Public Class MiPanelControl
                         End If
                     End If
                 Next
-                If estadoOcultoPorGrupo.ContainsKey(CStr(celdas(0))) Then hojaConfig.Cells(fila, 100).Value = estadoOcultoPorGrupo(CStr(celdas(0)))
+                If estadoOcultoPorGrupo.ContainsKey(CStr(celdas(0))) Then hojaConfig.Cells(fila, COLUMNA_CONTROL_VISIBILIDAD).Value = estadoOcultoPorGrupo(CStr(celdas(0)))
                 fila += 1
             Next
 
@@ -429,7 +430,7 @@ Partial Public Class MiPanelControl
             ' 1. CAPTURAR LOS GRUPOS Y LAS DESCRIPCIONES EXISTENTES
             Dim filaMax As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(Microsoft.Office.Interop.Excel.XlDirection.xlUp).Row
             Dim diccionarioGrupos As New Dictionary(Of String, Tuple(Of String, List(Of String)))
-            ' Columna 100: estado oculto del grupo, que se conserva al reescribir
+            ' Estado oculto de cada grupo (columna de control), que se conserva al reescribir
             Dim estadoOcultoPorGrupo As New Dictionary(Of String, Object)
 
             For r As Integer = 1 To filaMax
@@ -457,7 +458,8 @@ Partial Public Class MiPanelControl
                     ' A repeated group name in column A makes Add throw. This happens before
                     ' anything is cleared, so the sheet is left unchanged.
                     diccionarioGrupos.Add(nombreGrupo, Tuple.Create(descGrupo, hojasDelGrupo))
-                    If hojaConfig.Cells(r, 100).Value IsNot Nothing Then estadoOcultoPorGrupo(nombreGrupo) = hojaConfig.Cells(r, 100).Value
+                    Dim estadoOculto = hojaConfig.Cells(r, COLUMNA_CONTROL_VISIBILIDAD).Value
+                    If estadoOculto IsNot Nothing Then estadoOcultoPorGrupo(nombreGrupo) = estadoOculto
                 End If
             Next
 
@@ -515,7 +517,7 @@ Partial Public Class MiPanelControl
                     hojaConfig.Cells(fila, colGrp).Value = nombreH
                     colGrp += 1
                 Next
-                If estadoOcultoPorGrupo.ContainsKey(nombreGrupoIt) Then hojaConfig.Cells(fila, 100).Value = estadoOcultoPorGrupo(nombreGrupoIt)
+                If estadoOcultoPorGrupo.ContainsKey(nombreGrupoIt) Then hojaConfig.Cells(fila, COLUMNA_CONTROL_VISIBILIDAD).Value = estadoOcultoPorGrupo(nombreGrupoIt)
 
                 fila += 1
             Next
