@@ -44,7 +44,7 @@ Public Class FrmAyuda
 
     Private Sub Panel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
 
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.LightGray, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, DirectCast(sender, Control).ClientRectangle, Color.LightGray, ButtonBorderStyle.Solid)
 
     End Sub
     Private Sub TreeView1_NodeMouseClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles TreeView1.NodeMouseClick

@@ -132,7 +132,7 @@ Public Class FrmMostrarGruposOcultos
             Me.DialogResult = DialogResult.OK
             Me.Close()
         Catch ex As Exception
-            Debug.WriteLine("Error al desocultar carpetas de forma masiva: " & ex.Message)
+            MessageBox.Show("Error al mostrar los grupos ocultos: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Screen updating and alerts are turned back on even after an exception.
             If xWBk IsNot Nothing Then
@@ -156,7 +156,7 @@ Public Class FrmMostrarGruposOcultos
         End If
 
         ' Iteramos a través de la colección de hojas del libro.
-        For Each hoja As Worksheet In xWBk.Sheets
+        For Each hoja As Worksheet In xWBk.Worksheets
             If hoja.Name.Trim.Equals(nombreHoja.Trim, StringComparison.OrdinalIgnoreCase) Then
                 Return True
             End If ' Se compara ignorando mayúsculas/minúsculas para ser más permisivo.

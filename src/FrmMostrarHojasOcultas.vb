@@ -39,7 +39,7 @@ Public Class FrmMostrarHojasOcultas
                 Me.DialogResult = DialogResult.OK
                 Me.Close()
             Catch ex As Exception
-                Debug.WriteLine("Error al desocultar en masa: " & ex.Message)
+                MessageBox.Show("Error al hacer visibles las hojas: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 If wkb IsNot Nothing Then
                     wkb.Application.ScreenUpdating = True
@@ -78,7 +78,7 @@ Public Class FrmMostrarHojasOcultas
 
         Me.LstHojasOcultas.Items.Clear()
 
-        For Each ws As Excel.Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Sheets
+        For Each ws As Excel.Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
             ' Only plain hidden sheets are listed; very hidden ones stay out of reach of this
             ' dialog.
             If ws.Visible = Excel.XlSheetVisibility.xlSheetHidden Then

@@ -53,7 +53,7 @@ Partial Public Class MiPanelControl
             Dim libroTemporal As Excel.Workbook = app.ActiveWorkbook
 
             ' Eliminamos la hoja técnica oculta para que no viaje en los adjuntos del usuario
-            For Each h As Excel.Worksheet In libroTemporal.Sheets
+            For Each h As Excel.Worksheet In libroTemporal.Worksheets
                 If h.Name = "___ConfigTree" Then
                     h.Delete()
                     Exit For
@@ -216,7 +216,7 @@ Partial Public Class MiPanelControl
             Dim libroTemporal As Excel.Workbook = app.ActiveWorkbook
 
             ' Eliminamos la hoja técnica oculta para que no viaje en los adjuntos del usuario
-            For Each h As Excel.Worksheet In libroTemporal.Sheets
+            For Each h As Excel.Worksheet In libroTemporal.Worksheets
                 If h.Name = "___ConfigTree" Then
                     h.Delete()
                     Exit For
@@ -380,7 +380,7 @@ Partial Public Class MiPanelControl
             For Each nombreHoja In listaNombres
                 ' The row is rewritten from column 3 in sorted order. This matches the layout that
                 ' the group export reads.
-                hojaCfg.Cells(idGrupo, columnaDestino).Value = nombreHoja
+                hojaCfg.Cells(idGrupo, columnaDestino).Value = "'" & nombreHoja
                 columnaDestino += 1
             Next
             hojaCfg.Visible = visibilidadOriginal
@@ -406,7 +406,7 @@ Partial Public Class MiPanelControl
             Next
 
         Catch ex As Exception
-            System.Diagnostics.Debug.WriteLine("Error crítico al reordenar hojas del grupo: " & ex.Message)
+            MessageBox.Show("Error al ordenar las hojas del grupo: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' EndUpdate is placed in Finally so the tree repaints even if an error occurs after
             ' BeginUpdate.

@@ -292,9 +292,9 @@ Partial Public Class MiPanelControl
                     NodoActual.ImageIndex = Funciones.Indice_icono_grupocerrado
                     NodoActual.SelectedImageIndex = Funciones.Indice_icono_grupocerrado
                 End If
-            ElseIf NodoActual.Name = "HOJA" Then
-                ' The Tag is the key into libroActual.Sheets. A chart sheet fails the cast to
-                ' Worksheet, and that exception ends the whole walk in the caller.
+            ElseIf NodoActual.Name = "HOJA" AndAlso ExisteHojaFisica(NodoActual.Tag.ToString()) Then
+                ' The Tag is the key into libroActual.Sheets. A node whose sheet was renamed or
+                ' deleted keeps its icon.
                 Dim xlWorksheetr As Worksheet = libroActual.Sheets(NodoActual.Tag)
                 If xlWorksheetr.Visible = XlSheetVisibility.xlSheetVisible Then
                     NodoActual.ImageIndex = Funciones.Indice_icono_hoja

@@ -185,7 +185,7 @@ Partial Public Class MiPanelControl
             End If
 
             ' Seguidamente añadimos nodos en el root sin grupo para las hojas restantes que no estén asignadas
-            For Each wsRestante As Excel.Worksheet In Wb.Sheets
+            For Each wsRestante As Excel.Worksheet In Wb.Worksheets
                 Dim esHojaAMostrar As Boolean = False
                 Dim currentIconIndex As Integer = Indice_icono_hoja
 
@@ -423,6 +423,7 @@ Partial Public Class MiPanelControl
                             End If
                         End If
                     Catch ex As Exception
+                        RecargarHojasOnClic = True
                         Debug.WriteLine("Error al activar hoja por clic: " & ex.Message)
                     End Try
                 End If
@@ -571,7 +572,7 @@ Partial Public Class MiPanelControl
                     celdasAEliminar.ClearContents()
 
                     For j As Integer = 0 To hojasActualizadas.Count - 1
-                        ws.Cells(i, 3 + j).Value = hojasActualizadas(j)
+                        ws.Cells(i, 3 + j).Value = "'" & hojasActualizadas(j)
                     Next
                     ' Solo hay un sitio donde estará en un grupo, lo reasignamos y salimos
                     Exit For
@@ -598,7 +599,7 @@ Partial Public Class MiPanelControl
                         col += 1
                     End While
                     ' Si la encontramos la aprovechamos para añadir la hoja
-                    ws.Cells(filaGrupo, col).Value = nombreHoja
+                    ws.Cells(filaGrupo, col).Value = "'" & nombreHoja
                 End If
 
                 ' The group color is read from the tree before it is reloaded, so it reflects the

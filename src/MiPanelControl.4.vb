@@ -514,7 +514,7 @@ Partial Public Class MiPanelControl
 
                 Dim colGrp As Integer = 3
                 For Each nombreH As String In hojasDelGrupoIt
-                    hojaConfig.Cells(fila, colGrp).Value = nombreH
+                    hojaConfig.Cells(fila, colGrp).Value = "'" & nombreH
                     colGrp += 1
                 Next
                 If estadoOcultoPorGrupo.ContainsKey(nombreGrupoIt) Then hojaConfig.Cells(fila, COLUMNA_CONTROL_VISIBILIDAD).Value = estadoOcultoPorGrupo(nombreGrupoIt)
@@ -578,7 +578,7 @@ Partial Public Class MiPanelControl
     Public Function ExisteHojaFisica(nombreHoja As String) As Boolean
         If libroActual Is Nothing Then Return False
 
-        For Each hojaEnLibro As Microsoft.Office.Interop.Excel.Worksheet In libroActual.Sheets
+        For Each hojaEnLibro As Microsoft.Office.Interop.Excel.Worksheet In libroActual.Worksheets
             ' Names are compared trimmed and case-insensitive, so " Hoja1" matches "hoja1".
             If hojaEnLibro.Name.Trim().Equals(nombreHoja.Trim(), StringComparison.OrdinalIgnoreCase) Then
                 Return True

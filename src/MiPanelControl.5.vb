@@ -219,7 +219,7 @@ Partial Public Class MiPanelControl
             Dim c1 As Excel.Range = hojaOculta.Cells(f, C)
             Do While c1.Value IsNot Nothing
                 If CStr(c1.Value).ToLower() = nombreActual.ToLower() Then
-                    c1.Value = nuevoNombre
+                    c1.Value = "'" & nuevoNombre
                     Exit For
                 End If
                 C += 1
@@ -260,7 +260,7 @@ Partial Public Class MiPanelControl
         Dim respuesta As DialogResult
         ' Only sheets with xlSheetVisible are counted, because Excel requires at least one visible
         ' sheet to remain. Hidden or very hidden sheets do not count.
-        For Each ws As Excel.Worksheet In libroActual.Sheets
+        For Each ws As Excel.Worksheet In libroActual.Worksheets
             If ws.Visible = Excel.XlSheetVisibility.xlSheetVisible Then hojasVisibles += 1
         Next
 
@@ -361,7 +361,7 @@ Partial Public Class MiPanelControl
 
                         Dim columna As Integer = 3
                         For Each nombre As String In hojasDelGrupo
-                            hojaOculta.Cells(f, columna).Value = nombre
+                            hojaOculta.Cells(f, columna).Value = "'" & nombre
                             columna += 1
                         Next
                         Exit For
@@ -433,7 +433,7 @@ Partial Public Class MiPanelControl
             End If
 
             ' Agregar hojas no registradas
-            For Each ws As Excel.Worksheet In libroActual.Sheets
+            For Each ws As Excel.Worksheet In libroActual.Worksheets
                 If ws.Name <> "___ConfigTree" AndAlso Not ordenGlobal.Contains(ws.Name.ToLower()) Then
                     If String.IsNullOrEmpty(nombreHojaIgnorarAlOrdenar) OrElse ws.Name.ToLower() <> nombreHojaIgnorarAlOrdenar.ToLower() Then
                         ordenGlobal.Add(ws.Name.ToLower())  'Con ToLower() para que haga bien la comparación
@@ -445,7 +445,7 @@ Partial Public Class MiPanelControl
             If ordenGlobal.Count > 1 Then
                 ' Mover las hojas en Excel
                 For Each nombreHoja As String In ordenGlobal
-                    For Each ws As Excel.Worksheet In libroActual.Sheets
+                    For Each ws As Excel.Worksheet In libroActual.Worksheets
                         'Nos aseguramos de comparar pasando a minúsculas uno de los valores
                         If ws.Name.ToLower() = nombreHoja Then
                             ws.Move(After:=libroActual.Sheets(libroActual.Sheets.Count))

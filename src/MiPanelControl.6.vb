@@ -181,7 +181,8 @@ Partial Public Class MiPanelControl
             ' would otherwise block the panel waiting for the user.
             Me.libroActual.Application.DisplayAlerts = False
             ' Reloading on click stays off while the config sheet is deleted and tab order is
-            ' resynchronised, and is turned back on before the tree is reloaded.
+            ' resynchronised, and is turned back on before the tree is reloaded (after an error, in
+            ' the Finally).
             Funciones.RecargarHojasOnClic = False
 
             ' 3. Eliminamos la hoja oculta de configuración con todos los grupos
@@ -208,6 +209,7 @@ Partial Public Class MiPanelControl
                 Me.libroActual.Application.ScreenUpdating = True
                 Me.libroActual.Application.DisplayAlerts = True
             End If
+            Funciones.RecargarHojasOnClic = True
         End Try
 
 
@@ -282,7 +284,7 @@ Partial Public Class MiPanelControl
                 ' Activar los items de hojas ocultas si hay alguna hoja oculta OJO ADV
 
                 Dim hojaEstaOculta As Boolean = False
-                For Each hoja As Worksheet In Me.libroActual.Sheets
+                For Each hoja As Worksheet In Me.libroActual.Worksheets
                     ' Only xlSheetHidden counts here, so a workbook whose only hidden sheets are
                     ' very hidden leaves both unhide items disabled.
                     If hoja.Visible = XlSheetVisibility.xlSheetHidden Then
@@ -342,7 +344,7 @@ Partial Public Class MiPanelControl
                 ' ITEM EN PRINCIPAL ELIMINAR TODAS LAS DESCRIPCIONES
                 ItemEliminarTodasLasDescripociones.Enabled = ExisteGruposConDesc
 
-                For Each hoja As Worksheet In Me.libroActual.Sheets
+                For Each hoja As Worksheet In Me.libroActual.Worksheets
                     ' Tab.ColorIndex comes back as an Object, hence the conversion. A tab without
                     ' colour reports xlColorIndexNone (-4142), so any other value means the tab is
                     ' coloured.
@@ -583,7 +585,7 @@ Partial Public Class MiPanelControl
     End Sub
 
 
-    Private Sub MenuCarpetas_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles MenuRaiz.Closed
+    Private Sub MenuCarpetas_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles MenuCarpetas.Closed
         ' Limpiamos la región en el momento preciso en que el menú se cierra.
         Dim menu As ContextMenuStrip = DirectCast(sender, ContextMenuStrip)
         menu.Region = Nothing

@@ -259,7 +259,7 @@ Partial Public Class MiPanelControl
             Catch ex As Exception
                 MessageBox.Show("Error al quitar el color en Excel: " & ex.Message, "Error")
             Finally
-                libroActual.Application.ScreenUpdating = True
+                If libroActual IsNot Nothing Then libroActual.Application.ScreenUpdating = True
             End Try
         End If
     End Sub

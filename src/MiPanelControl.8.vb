@@ -45,7 +45,7 @@ Partial Public Class MiPanelControl
                             Do While wsConfigAntiguo.Cells(i, colOrigenHoja).Value IsNot Nothing
                                 Dim nombreHojaVinculada As String = CStr(wsConfigAntiguo.Cells(i, colOrigenHoja).Value)
                                 If listaHojas.Contains(nombreHojaVinculada) Then
-                                    wsConfigNuevo.Cells(filaNuevoConfig, colDestinoHoja).Value = nombreHojaVinculada
+                                    wsConfigNuevo.Cells(filaNuevoConfig, colDestinoHoja).Value = "'" & nombreHojaVinculada
                                     colDestinoHoja += 1
                                 End If
                                 colOrigenHoja += 1

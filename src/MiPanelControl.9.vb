@@ -51,6 +51,8 @@ Partial Public Class MiPanelControl
                 Dim hRegion As IntPtr = CreateRoundRectRgn(0, 0, menuWidth, menuHeight, 4, 4)
                 If hRegion <> IntPtr.Zero Then
                     menu.Region = Region.FromHrgn(hRegion)
+                    ' Region.FromHrgn copia la región: el objeto GDI se libera
+                    DeleteObject(hRegion)
                 End If
             End If
         Catch ex As Exception
@@ -102,7 +104,7 @@ Partial Public Class MiPanelControl
             ' before hiding. Very hidden sheets are not counted.
             If hoja.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                 Dim cantidadHojasVisibles As Integer = 0
-                For Each wsCount As Excel.Worksheet In libroActual.Sheets
+                For Each wsCount As Excel.Worksheet In libroActual.Worksheets
                     If wsCount.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                         cantidadHojasVisibles += 1
                     End If
@@ -353,7 +355,7 @@ Partial Public Class MiPanelControl
         Dim conteoHojas As Integer = 0
         If Wba Is Nothing Then Return 0
 
-        For Each wst As Excel.Worksheet In Wba.Sheets
+        For Each wst As Excel.Worksheet In Wba.Worksheets
             ' Filtro de exclusión estricto: omitimos los configs de control interno
             If wst.Name <> "___ConfigTree" Then
                 conteoHojas += 1
@@ -627,6 +629,15 @@ Partial Public Class MiPanelControl
 
                 ' Cancel leaves both the group flag and the sheets unchanged.
                 If respuesta = DialogResult.Cancel Then Exit Sub
+            End If
+
+            ' Excel no deja ocultar la última hoja visible: si todas las visibles están en el grupo, no se cambia nada
+            If ocultar AndAlso accionRevertirContenido AndAlso respuesta = DialogResult.Yes Then
+                Dim hojasDelGrupo = TreeView1.SelectedNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Tag.ToString().ToLower()).ToList()
+                If Not libroActual.Worksheets.Cast(Of Excel.Worksheet)().Any(Function(h) h.Visible = Excel.XlSheetVisibility.xlSheetVisible AndAlso Not hojasDelGrupo.Contains(h.Name.ToLower())) Then
+                    MessageBox.Show("No se pueden ocultar las hojas del grupo '" & nombreGrupoActual & "' porque un libro de Excel debe contener al menos una hoja de cálculo visible.", "MT Sheet Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Exit Sub
+                End If
             End If
 
 

@@ -74,4 +74,8 @@ Partial Public Class MiPanelControl
     Private Shared Function CreateRoundRectRgn(ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, ByVal nWidthEllipse As Integer, ByVal nHeightEllipse As Integer) As IntPtr
     End Function
 
+    <DllImport("gdi32.dll", EntryPoint:="DeleteObject")>
+    Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+    End Function
+
 End Class

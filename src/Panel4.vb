@@ -12,15 +12,15 @@ Partial Public Class MiPanelControl
     ''' Copies one sheet into libroActual. datosOrigen is "workbookName|sheetName".
     ''' hojaReferencia picks the position; if it is empty or no longer exists, the copy goes
     ''' after the last sheet. If caerEnGrupo is set and filaGrupoDestino &gt; 0, the name is
-    ''' also written into that group's row of ___ConfigTree.
+    ''' also written into that group's row of ___ConfigTree. Returns whether the sheet was copied.
     ''' </summary>
-    Private Sub ProcesarInyeccionDeHojaInterLibros(datosOrigen As String, caerEnGrupo As Boolean, filaGrupoDestino As Integer, hojaReferencia As String, insertarAntes As Boolean)
-        If libroActual Is Nothing OrElse String.IsNullOrEmpty(datosOrigen) Then Exit Sub
+    Private Function ProcesarInyeccionDeHojaInterLibros(datosOrigen As String, caerEnGrupo As Boolean, filaGrupoDestino As Integer, hojaReferencia As String, insertarAntes As Boolean) As Boolean
+        If libroActual Is Nothing OrElse String.IsNullOrEmpty(datosOrigen) Then Return False
 
         Try
             ' Input without a "|" makes partes(1) throw; the Catch below only logs it and
-            ' nothing is copied.
-            Dim partes = datosOrigen.Split("|"c)
+            ' nothing is copied. Only the first "|" splits, since a sheet name may hold one.
+            Dim partes = datosOrigen.Split(New Char() {"|"c}, 2)
             Dim nombreLibroOrigen = partes(0)
             Dim nombreHojaOrigen = partes(1)
 
@@ -36,7 +36,7 @@ Partial Public Class MiPanelControl
             Next
 
             ' If the source workbook has been closed since the copy, this exits silently.
-            If wbF Is Nothing Then Exit Sub
+            If wbF Is Nothing Then Return False
 
             app.ScreenUpdating = False
             app.DisplayAlerts = False
@@ -60,18 +60,22 @@ Partial Public Class MiPanelControl
                 hojaAncla = libroActual.Sheets(hojaReferencia)
             End If
 
+            ' The copy is taken by its position next to the anchor: a copy of a hidden sheet is
+            ' not activated by Excel.
+            Dim actSheet As Excel.Worksheet
             If hojaAncla IsNot Nothing Then
                 If insertarAntes Then
                     hojaFuente.Copy(Before:=hojaAncla)
+                    actSheet = libroActual.Sheets(hojaAncla.Index - 1)
                 Else
                     hojaFuente.Copy(After:=hojaAncla)
+                    actSheet = libroActual.Sheets(hojaAncla.Index + 1)
                 End If
             Else
                 hojaFuente.Copy(After:=libroActual.Sheets(libroActual.Sheets.Count))
+                actSheet = libroActual.Sheets(libroActual.Sheets.Count)
             End If
 
-            ' Relies on Excel activating the sheet that Copy just created.
-            Dim actSheet = CType(libroActual.ActiveSheet, Excel.Worksheet)
             actSheet.Name = nombreFinal
             ' Forced visible whatever the source sheet's visibility.
             actSheet.Visible = Excel.XlSheetVisibility.xlSheetVisible
@@ -121,7 +125,7 @@ Partial Public Class MiPanelControl
                 ' reading loop above.
                 Dim colOff As Integer = 3
                 For Each dI As String In hijos
-                    wsCfg.Cells(filaGrupoDestino, colOff).Value = dI
+                    wsCfg.Cells(filaGrupoDestino, colOff).Value = "'" & dI
                     colOff += 1
                 Next
                 wsCfg.Visible = estVis
@@ -143,8 +147,10 @@ Partial Public Class MiPanelControl
                 libroActual.Activate()
                 actSheet.Activate()
             End If
+            Return True
         Catch ex As Exception
             Debug.WriteLine("Error en motor unificado posicional: " & ex.Message)
+            Return False
         Finally
             ' Both settings end as True, not as their values before the call.
             If libroActual IsNot Nothing Then
@@ -153,7 +159,7 @@ Partial Public Class MiPanelControl
             End If
             RecargarHojasOnClic = True
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Shared, so a sheet copied in one workbook's panel can be pasted from another workbook's
@@ -211,7 +217,7 @@ Partial Public Class MiPanelControl
                 libroTemp.Windows(1).Visible = False
 
                 Dim listaHojas As New List(Of String)
-                For Each ws As Excel.Worksheet In libroTemp.Sheets
+                For Each ws As Excel.Worksheet In libroTemp.Worksheets
                     ' The config sheet is never offered for import.
                     If ws.Name <> "___ConfigTree" Then listaHojas.Add(ws.Name)
                 Next
@@ -257,10 +263,8 @@ Partial Public Class MiPanelControl
                 For Each hCur In hSelec
                     ' Inyección posicional secuencial para el bulto completo
                     Dim toPaste As String = libroTemp.Name & "|" & hCur
-                    ProcesarInyeccionDeHojaInterLibros(toPaste, cG, iG, "", False)
-                    ' Counts every call; errors inside are logged and swallowed there, so a
-                    ' failed copy is still counted.
-                    contExito += 1
+                    ' Only the sheets actually copied are counted.
+                    If ProcesarInyeccionDeHojaInterLibros(toPaste, cG, iG, "", False) Then contExito += 1
                 Next
 
                 ' Closed only after all copies, since each copy reads from this open workbook.

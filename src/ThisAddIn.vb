@@ -116,6 +116,12 @@ Partial Public Class ThisAddIn
                     ' Registered only after setup finishes. The ContainsKey check above depends on
                     ' this entry to avoid a second pane for the same handle.
                     travelPanes.Add(idVentana, PanelPrincipal)
+                    ' Al cerrarse la ventana se destruye su panel: sale de la colección y del diccionario
+                    Dim panelDeLaVentana = PanelPrincipal
+                    AddHandler nuevoPanel.Disposed, Sub()
+                                                       CustomTaskPanes.Remove(panelDeLaVentana)
+                                                       travelPanes.Remove(idVentana)
+                                                   End Sub
                 End If
             End If
         Catch ex As Exception
@@ -173,7 +179,7 @@ Partial Public Class ThisAddIn
                             Dim celda As Range = DirectCast(hojaConfig.Cells(fila, col), Range)
                             While celda.Value IsNot Nothing
                                 If CStr(celda.Value).ToLower() = NombreHojaActiva.ToLower() Then
-                                    celda.Value = hoja.Name
+                                    celda.Value = "'" & hoja.Name
                                     ' Exit For also ends the row loop, so only the first matching
                                     ' cell in the sheet is renamed.
                                     Exit For
@@ -314,6 +320,8 @@ Partial Public Class ThisAddIn
     ''' </summary>
     Private Sub Application_WorkbookNewSheet(ByVal Wb As Workbook, ByVal Sh As Object)
         Dim nuevaHoja As Worksheet = TryCast(Sh, Worksheet)
+        ' Una hoja de gráfico nueva no sale en el panel
+        If nuevaHoja Is Nothing Then Return
         ' Assigning False removes the tab colour, so a duplicated sheet does not carry its
         ' source's colour into the tree.
         nuevaHoja.Tab.Color = False
@@ -321,7 +329,7 @@ Partial Public Class ThisAddIn
         ' excludes it.
         ConteoHojasActivo = Wb.Sheets.Count
         PermitirEventos = True
-        Dim UltimaHoja As Worksheet = Wb.Sheets(Wb.Sheets.Count)
+        Dim UltimaHoja As Object = Wb.Sheets(Wb.Sheets.Count)
         ' New and duplicated sheets always end up after the current last sheet.
         nuevaHoja.Move(After:=UltimaHoja)
         MensajeOrigenEvento = "Se creó o duplicó una pestaña"
@@ -703,7 +711,7 @@ Partial Public Class ThisAddIn
                 Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
                 Dim cambioDetectado As Boolean = False
                 ' Recorremos todas las hojas de Excel en el libro
-                For Each hoja As Worksheet In Wb.Sheets
+                For Each hoja As Worksheet In Wb.Worksheets
                     ' Saltamos la hoja de configuración
                     If hoja.Name = "___ConfigTree" Then Continue For
                     ' --- SEGURO NATIVO DE RAM ANTES DE RECURRIR AL INVENTARIO ---
@@ -723,22 +731,21 @@ Partial Public Class ThisAddIn
                             ' on here and in the Catch block.
                             Application.EnableEvents = False
                             hojaConfig.Unprotect(SEC_HOJA_CONFIG)
+                            cambioDetectado = False
                             ' Actualizamos físicamente la hoja oculta para que que cuadre con la hoja
                             For fila = 1 To lastRow
                                 ' Buscamos columna por columna la coincidencia
                                 Dim col As Integer = 3
                                 While hojaConfig.Cells(fila, col).Value IsNot Nothing
                                     If CStr(hojaConfig.Cells(fila, col).Value).ToLower() = nombreGuardadoEnInventario.ToLower() Then
-                                        hojaConfig.Cells(fila, col).Value = nombreActual
+                                        hojaConfig.Cells(fila, col).Value = "'" & nombreActual
                                         cambioDetectado = True
                                         Exit While
                                     End If
                                     col += 1
                                 End While
 
-                                ' cambioDetectado is not reset between sheets. Once it is True,
-                                ' each later sheet in this pass is only checked against row 1
-                                ' before the row loop exits.
+                                ' Only the first matching cell of each renamed sheet is rewritten.
                                 If cambioDetectado Then Exit For
                             Next
 
@@ -805,7 +812,7 @@ Partial Public Class ThisAddIn
 
         ' Names are trimmed and compared ignoring case. Other checks in this class compare against
         ' "___ConfigTree" exactly.
-        For Each hoja As Worksheet In libroActualExcel.Sheets
+        For Each hoja As Worksheet In libroActualExcel.Worksheets
 
             ' Quitamos espacios por error de usuario
             Dim nombreReal As String = hoja.Name.Trim()
@@ -840,7 +847,7 @@ Partial Public Class ThisAddIn
         Try
             Dim movimientoDetectadoFisicamente As Boolean = False
             Dim contadorPestañasActuales As Integer = 0
-            For Each wsActual As Worksheet In Wb.Sheets
+            For Each wsActual As Worksheet In Wb.Worksheets
                 ' Saltamos la hoja de base de datos técnica oculta por completo
                 If wsActual.Name = "___ConfigTree" Then Continue For
                 contadorPestañasActuales += 1
@@ -890,7 +897,7 @@ Partial Public Class ThisAddIn
                 Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
 
                 Dim historialIndices As New Dictionary(Of String, Integer)
-                For Each wsActual As Worksheet In Wb.Sheets
+                For Each wsActual As Worksheet In Wb.Worksheets
                     ' Saltamos la hoja de base de datos técnica oculta por completo
                     If wsActual.Name = "___ConfigTree" Then Continue For
 
@@ -923,7 +930,7 @@ Partial Public Class ThisAddIn
 
 
                         For Each hijo In nodosOrdenados
-                            hojaConfig.Cells(i, c).Value = hijo
+                            hojaConfig.Cells(i, c).Value = "'" & hijo
                             c += 1
                         Next
                     End If
@@ -946,7 +953,7 @@ Partial Public Class ThisAddIn
         If Wba IsNot Nothing Then
 
 
-            For Each hoja As Worksheet In Wba.Sheets
+            For Each hoja As Worksheet In Wba.Worksheets
 
 
                 ' Excluye la hoja oculta

@@ -37,7 +37,8 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ' Una celda vacía da Nothing; un texto que empieza por "'" se guarda sin el apóstrofo; Nothing o "" vacían
+        ' Una celda vacía da Nothing; un texto que empieza por "'" se guarda sin el apóstrofo; Nothing o "" vacían.
+        ' Como en Excel, un texto sin apóstrofo que se lee como número ("001", "2024") se guarda como número
         Public Property Value As Object
             Get
                 If F1 = F2 AndAlso C1 = C2 Then Return Hoja.Leer(F1, C1)
@@ -53,7 +54,9 @@ Namespace Microsoft.Office.Interop.Excel
                 Dim v As Object = If(Vacio(value) OrElse TypeOf value Is DBNull, Nothing, value)
                 If TypeOf v Is String Then
                     Dim s = CStr(v)
+                    Dim numero As Double
                     v = If(s = "", Nothing, If(s.StartsWith("'"), s.Substring(1), s))
+                    If Not s.StartsWith("'") AndAlso Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, numero) AndAlso Not Double.IsNaN(numero) AndAlso Not Double.IsInfinity(numero) Then v = numero
                 ElseIf TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Single OrElse TypeOf v Is Decimal Then
                     v = Convert.ToDouble(v)
                 End If

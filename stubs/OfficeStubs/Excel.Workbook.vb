@@ -67,6 +67,12 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbook
         Public ReadOnly Property Application As Application
         Public ReadOnly Property Sheets As Sheets
+        ' Este sustituto no tiene hojas de gráfico: las hojas de cálculo son todas las hojas
+        Public ReadOnly Property Worksheets As Sheets
+            Get
+                Return Sheets
+            End Get
+        End Property
         Public ReadOnly Property Windows As Windows
         Friend ReadOnly Hojas As New List(Of Worksheet)
         Friend ReadOnly Seleccion As New List(Of Worksheet)
@@ -215,7 +221,8 @@ Namespace Microsoft.Office.Interop.Excel
                               Next
                               app.MarcarCambio()
                               If app.ActiveWorkbook IsNot destino Then destino.Activate()
-                              copias(0).Activar()
+                              ' Como en Excel, la copia de una hoja oculta queda oculta y no pasa a ser la activa
+                              If copias(0).Visible = XlSheetVisibility.xlSheetVisible Then copias(0).Activar()
                           End Sub)
         End Sub
     End Class
