@@ -608,6 +608,8 @@ Partial Public Class MiPanelControl
             ' A group node's Name is "GRUPO_" plus its row in ___ConfigTree, so "GRUPO_7" edits
             ' row 7. Any other suffix makes ToInt32 throw, and the Catch below handles it.
             Dim filaExcelGrupoSeleccionado As Integer = Convert.ToInt32(TreeView1.SelectedNode.Name.Replace("GRUPO_", ""))
+            ' Las hojas del grupo se leen antes de la pregunta: mientras está abierta, una recarga del árbol puede cambiar la selección
+            Dim hojasDelGrupo = TreeView1.SelectedNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Tag.ToString().ToLower()).ToList()
 
             ' The question is asked only when the group holds sheets whose state would change.
             If ocultar = True And GrupoTieneHojasVisibles = True Then accionRevertirContenido = True
@@ -633,7 +635,6 @@ Partial Public Class MiPanelControl
 
             ' Excel no deja ocultar la última hoja visible: si todas las visibles están en el grupo, no se cambia nada
             If ocultar AndAlso accionRevertirContenido AndAlso respuesta = DialogResult.Yes Then
-                Dim hojasDelGrupo = TreeView1.SelectedNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Tag.ToString().ToLower()).ToList()
                 If Not libroActual.Worksheets.Cast(Of Excel.Worksheet)().Any(Function(h) h.Visible = Excel.XlSheetVisibility.xlSheetVisible AndAlso Not hojasDelGrupo.Contains(h.Name.ToLower())) Then
                     MessageBox.Show("No se pueden ocultar las hojas del grupo '" & nombreGrupoActual & "' porque un libro de Excel debe contener al menos una hoja de cálculo visible.", "MT Sheet Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Sub

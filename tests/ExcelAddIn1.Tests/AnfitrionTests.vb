@@ -24,6 +24,11 @@ Public Class AnfitrionTests
         Dim segundo = Panel(host, 1)
         Assert.NotSame(p, segundo)
         Assert.Equal({"Uno"}, Hijos(segundo))
+
+        ' Al cerrar la ventana del segundo libro, su panel deja la colección de paneles
+        host.Ventanas(host.Excel.Windows(2)).Close()
+        Assert.True(Esperar(Function() host.Excel.Windows.Count = 1))
+        Assert.Same(p, host.Complemento.CustomTaskPanes.Single().Control)
     End Sub
 
     <Fact>

@@ -267,6 +267,16 @@ Public Class GruposTests
         Assert.Contains(vistos, Function(v) v.Contains("seleccione al menos un grupo"))
         Assert.Equal({"Dos", "Marzo"}, Hijos(p))
         Assert.Equal(Excel.XlSheetVisibility.xlSheetVisible, Hoja("Febrero").Visible)
+
+        ' Con todas las hojas visibles en el grupo, ocultarlas se niega y nada cambia
+        Hoja("Enero").Visible = Excel.XlSheetVisibility.xlSheetHidden
+        Hoja("Marzo").Visible = Excel.XlSheetVisibility.xlSheetHidden
+        vistos = Menu(p, "Dos", p.ItemOcultarGrupo, Dialogos.Pulsar("Yes"))
+        Assert.Contains(vistos, Function(v) v.Contains("al menos una hoja de cálculo visible"))
+        Assert.Equal("0", CStr(Hoja("___ConfigTree").Cells(2, 100).Value))
+        Assert.Equal(Excel.XlSheetVisibility.xlSheetVeryHidden, Hoja("___ConfigTree").Visible)
+        Assert.Equal(Excel.XlSheetVisibility.xlSheetVisible, Hoja("Febrero").Visible)
+        Assert.Equal({"Dos"}, Hijos(p))
     End Sub
 
     <Fact>
@@ -303,29 +313,30 @@ Public Class GruposTests
 
     <Fact>
     Public Sub G10_ArrastrarHojasYGruposDentroDelPanel()
-        Dim p = Abrir({"Enero", "Febrero", "Marzo", "Suelta", "Otra"}, {Fila(False, "Uno", "", "Enero", "Febrero"), Fila(False, "Dos", "", "Marzo"), Fila(True, "Tres")})
+        Dim p = Abrir({"Enero", "Febrero", "Marzo", "Suelta", "Otra", "007"}, {Fila(False, "Uno", "", "Enero", "Febrero"), Fila(False, "Dos", "", "Marzo"), Fila(True, "Tres", "", "007")})
         Menu(p, "", p.ItemExpandirTodo)
         Soltar(p, "Suelta", "Dos")
         Assert.Equal({"Marzo", "Suelta"}, Grupo(1))
         Assert.True(Esperar(Function() Hijos(p, "Dos").SequenceEqual({"Marzo", "Suelta"})))
-        ' El grupo oculto sigue oculto tras reescribirse ___ConfigTree
+        ' El grupo oculto sigue oculto tras reescribirse ___ConfigTree, y su hoja "007" sigue escrita como texto
         Assert.Equal("1", CStr(Hoja("___ConfigTree").Cells(3, 100).Value))
+        Assert.Equal({"007"}, Grupo(2))
         Assert.DoesNotContain("Tres", Hijos(p))
         Soltar(p, "Dos\Suelta", "")
         Assert.Equal({"Marzo"}, Grupo(1))
         Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Suelta", "Otra"})))
         Soltar(p, "Suelta", "Uno\Febrero")
         Assert.Equal({"Enero", "Suelta", "Febrero"}, Grupo(0))
-        Assert.Equal({"Enero", "Suelta", "Febrero", "Marzo", "Otra"}, Tabs())
+        Assert.Equal({"Enero", "Suelta", "Febrero", "Marzo", "007", "Otra"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p, "Uno").SequenceEqual({"Enero", "Suelta", "Febrero"})))
         Soltar(p, "Uno\Suelta", "Otra", arriba:=False)
         Assert.Equal({"Enero", "Febrero"}, Grupo(0))
-        Assert.Equal({"Enero", "Febrero", "Marzo", "Otra", "Suelta"}, Tabs())
+        Assert.Equal({"Enero", "Febrero", "Marzo", "007", "Otra", "Suelta"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Uno", "Dos", "Otra", "Suelta"})))
         Soltar(p, "Dos", "Uno")
         Assert.Equal({"Dos", "Uno", "Tres"}, FilasConfig(Libro).Select(Function(f) f(0)))
         Assert.Equal("1", CStr(Hoja("___ConfigTree").Cells(3, 100).Value))
-        Assert.Equal({"Marzo", "Enero", "Febrero", "Otra", "Suelta"}, Tabs())
+        Assert.Equal({"Marzo", "Enero", "Febrero", "007", "Otra", "Suelta"}, Tabs())
         Assert.True(Esperar(Function() Hijos(p).Take(2).SequenceEqual({"Dos", "Uno"})))
         Assert.DoesNotContain("Tres", Hijos(p))
     End Sub

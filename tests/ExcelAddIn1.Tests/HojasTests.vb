@@ -104,6 +104,12 @@ Public Class HojasTests
         Assert.Equal({"Ene", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
         Assert.Equal({"Trimestre", Nothing, "Ene", "Febrero"}, FilasConfig(Libro)(0))
         Assert.Equal({"Ene", "Febrero"}, Hijos(p, "Trimestre"))
+        ' Un nombre que Excel leería como número se guarda como texto
+        Using d As New Dialogos(Escribir("001"))
+            Elegir(p, "Trimestre\Ene", p.ItemRenombrarHoja)
+        End Using
+        Assert.Equal({"Trimestre", Nothing, "001", "Febrero"}, FilasConfig(Libro)(0))
+        Assert.Equal({"001", "Febrero"}, Hijos(p, "Trimestre"))
 
         Using d As New Dialogos(Escribir(New String("x"c, 32)), Dialogos.Pulsar("OK"), Escribir("febrero"), Dialogos.Pulsar("OK"))
             Elegir(p, "Marzo", p.ItemRenombrarHojaSuelta)
@@ -112,7 +118,7 @@ Public Class HojasTests
             Assert.Contains("31 caracteres", d.Vistos(1))
             Assert.Contains("ya existe", d.Vistos(3))
         End Using
-        Assert.Equal({"Ene", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
+        Assert.Equal({"001", "Febrero", "Marzo"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
         Assert.Equal({"Trimestre", "Marzo"}, Hijos(p))
     End Sub
 

@@ -115,8 +115,14 @@ Public Class LibrosTests
 
     <Fact>
     Public Sub W3_ImportaLasHojasElegidasDeUnArchivoEnElGrupoSinTocarElArchivo()
-        Dim p = ArrancarDosLibros()
-        Dim fuente = CrearLibro("Fuente", {"Uno", "Dos", "Tres"})
+        ' "Tres" está oculta en el archivo; la hoja de nombre largo ya existe en Destino y su copia no se puede renombrar
+        Dim largo = "Resumen anual de ventas por mes"
+        Dim p = ArrancarDosLibros({"Largos", "", largo})
+        Dim fuente = CrearLibro("Fuente", {"Uno", "Dos", "Tres", largo})
+        Using wb As New XLWorkbook(fuente)
+            wb.Worksheet("Tres").Visibility = XLWorksheetVisibility.Hidden
+            wb.Save()
+        End Using
         Dim huella = IO.File.ReadAllBytes(fuente)
 
         ' Sin hojas elegidas se niega y sigue abierto; Cancelar cierra el archivo sin importar
@@ -133,6 +139,7 @@ Public Class LibrosTests
                                                     Dim lista = DirectCast(f, ExcelAddIn1.FrmImportarOpciones).LstHojasImportar
                                                     lista.SetSelected(lista.Items.IndexOf("Uno"), True)
                                                     lista.SetSelected(lista.Items.IndexOf("Tres"), True)
+                                                    lista.SetSelected(lista.Items.IndexOf(largo), True)
                                                     Dialogos.Pulsar("Aceptar")(f)
                                                 End Sub)
             Accion(p(1), "Zona", p(1).ItemImportarEnCarpeta)
