@@ -409,7 +409,7 @@ Partial Public Class MiPanelControl
                             If ws.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                                 ' The flag is lowered around Activate so that the sheet-activation
                                 ' handling triggered by this click does not reload the tree. It is
-                                ' raised again only after Activate returns.
+                                ' raised again after Activate returns, or in the Catch if it fails.
                                 RecargarHojasOnClic = False
 
                                 ' Activar la hoja

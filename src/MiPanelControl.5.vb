@@ -311,11 +311,11 @@ Partial Public Class MiPanelControl
 
             ' Copiar la hoja justo detrás de la original.
             Dim hojaOriginal = DirectCast(libroActual.Sheets(nombreOriginal), Excel.Worksheet)
-            ' Copying with After places the copy right behind the original and makes it the active
-            ' sheet. That is why the name Excel gave it, such as "Hoja1 (2)", is read from
-            ' ActiveSheet.
+            ' Copying with After places the copy right behind the original, so the name Excel gave
+            ' it, such as "Hoja1 (2)", is read from the next position. The copy of a hidden sheet
+            ' does not become the active sheet.
             hojaOriginal.Copy(After:=hojaOriginal)
-            Dim hojaNueva = DirectCast(libroActual.ActiveSheet, Excel.Worksheet)
+            Dim hojaNueva = DirectCast(libroActual.Sheets(hojaOriginal.Index + 1), Excel.Worksheet)
             Dim nombreNuevo As String = hojaNueva.Name
 
             ' Si la hoja original está en un grupo, la copia se registra en el mismo grupo.

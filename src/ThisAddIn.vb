@@ -946,7 +946,7 @@ Partial Public Class ThisAddIn
         End Try
     End Sub
     ''' <summary>
-    ''' Only a sheet named exactly ___ConfigTree is left out of the count.
+    ''' Chart sheets and a sheet named exactly ___ConfigTree are left out of the count.
     ''' </summary>
     Private Function ContarHojasValidasEnLibro(Wba As Workbook) As Integer
         Dim contador As Integer = 0

@@ -19,11 +19,13 @@ Public Class AnfitrionTests
         Assert.Equal({"Trimestre", "Marzo"}, Hijos(p))
         Assert.Equal({"Enero", "Febrero"}, Hijos(p, "Trimestre"))
 
-        host.Excel.Workbooks.Open(CrearLibro("Otro", {"Uno"}))
+        ' Pasar de "Enero" al otro libro, que activa "Uno", no es un renombrado: su grupo conserva "Enero"
+        host.Excel.Workbooks.Open(CrearLibro("Otro", {"Uno", "Enero"}, {"G", "", "Enero"}))
         Esperar(Function() host.Excel.Windows.Count = 2)
         Dim segundo = Panel(host, 1)
         Assert.NotSame(p, segundo)
-        Assert.Equal({"Uno"}, Hijos(segundo))
+        Assert.Equal({"G", "Uno"}, Hijos(segundo))
+        Assert.Equal({"Enero"}, Hijos(segundo, "G"))
 
         ' Al cerrar la ventana del segundo libro, su panel deja la colección de paneles
         host.Ventanas(host.Excel.Windows(2)).Close()

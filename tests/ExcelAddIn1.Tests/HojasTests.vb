@@ -155,6 +155,12 @@ Public Class HojasTests
         Elegir(p, "Marzo", p.ItemDuplicarHojaSuelta)
         Assert.True(Esperar(Function() Hijos(p).SequenceEqual({"Trimestre", "Marzo", "Marzo (2)", "Hoja1"})))
         Assert.Equal({"Enero", "Enero (2)", "Febrero", "Marzo", "Marzo (2)", "Hoja1"}, Pestanas(Libro).Where(Function(n) n <> "___ConfigTree"))
+        ' La copia de una hoja oculta queda oculta y en su grupo
+        Hoja("Febrero").Visible = Excel.XlSheetVisibility.xlSheetHidden
+        Elegir(p, "", p.ItemMostrarHojasEnArbol)
+        Elegir(p, "Trimestre\Febrero", p.ItemDuplicarHoja)
+        Assert.Equal({"Trimestre", Nothing, "Enero", "Enero (2)", "Febrero", "Febrero (2)"}, FilasConfig(Libro)(0))
+        Assert.Equal(Excel.XlSheetVisibility.xlSheetHidden, Hoja("Febrero (2)").Visible)
     End Sub
 
     <Fact>
