@@ -55,8 +55,13 @@ Namespace Microsoft.Office.Interop.Excel
                 If TypeOf v Is String Then
                     Dim s = CStr(v)
                     Dim numero As Double
-                    v = If(s = "", Nothing, If(s.StartsWith("'"), s.Substring(1), s))
-                    If Not s.StartsWith("'") AndAlso Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, numero) AndAlso Not Double.IsNaN(numero) AndAlso Not Double.IsInfinity(numero) Then v = numero
+                    If s = "" Then
+                        v = Nothing
+                    ElseIf s.StartsWith("'") Then
+                        v = s.Substring(1)
+                    ElseIf Double.TryParse(s, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, numero) AndAlso Not Double.IsNaN(numero) AndAlso Not Double.IsInfinity(numero) Then
+                        v = numero
+                    End If
                 ElseIf TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Single OrElse TypeOf v Is Decimal Then
                     v = Convert.ToDouble(v)
                 End If

@@ -172,8 +172,8 @@ Namespace Microsoft.Office.Interop.Excel
             End If
         End Sub
 
-        ' Con Before/After la copia "Nombre (2)" va a ese libro y queda activa, sin WorkbookNewSheet (como en
-        ' Excel, solo Sheets.Add lo lanza); sin ninguno de los dos va a un libro nuevo (NewWorkbook)
+        ' Con Before/After la copia "Nombre (2)" va a ese libro y queda activa si es visible, sin WorkbookNewSheet
+        ' (como en Excel, solo Sheets.Add lo lanza); sin ninguno de los dos va a un libro nuevo (NewWorkbook)
         Public Sub Copy(Optional Before As Object = Nothing, Optional After As Object = Nothing)
             Workbook.CopiarHojas(New List(Of Worksheet) From {Me}, Before, After)
         End Sub
