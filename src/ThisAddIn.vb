@@ -77,10 +77,10 @@ Partial Public Class ThisAddIn
                     ' last pane created.
                     PanelPrincipal = CustomTaskPanes.Add(nuevoPanel, "MT Sheet Manager", Wn)
 
-                    ' 1. Roles Principales de Anclaje (Posición Nativa XML de Office)
+                    ' Roles Principales de Anclaje (Posición Nativa XML de Office)
                     PanelPrincipal.DockPosition = My.Settings.TaskPaneDockPosition
 
-                    ' 2. Asignación de Geometría Objetivo por Lado de Anclaje
+                    ' Asignación de Geometría Objetivo por Lado de Anclaje
                     If PanelPrincipal.DockPosition = MsoCTPDockPosition.msoCTPDockPositionFloating Then ' Modo Flotante (Independiente)
                         Try
                         Catch ex As Exception
@@ -487,7 +487,7 @@ Partial Public Class ThisAddIn
         Try
             If Wb IsNot Nothing Then
 
-                ' 1. Ejecutamos el Reconciliador Físico de Nombres antes de dibujar el TreeView
+                ' Ejecutamos el Reconciliador Físico de Nombres antes de dibujar el TreeView
                 DetectarYReconciliarRenombradosDesdeBarraExcel(Wb)
 
                 For Each kvp In travelPanes
@@ -542,11 +542,11 @@ Partial Public Class ThisAddIn
     ''' </summary>
     Private Sub SalvarGeometriaPanel(panel As CustomTaskPane)
         Try
-            ' 1. Recuperamos siempre nuestro panel desde el motor centralizado
+            ' Recuperamos siempre nuestro panel desde el motor centralizado
             Dim PanelRecuperado As CustomTaskPane = ObtenerPanelDeVentanaActiva()
 
             If PanelRecuperado IsNot Nothing Then
-                ' 2. Salvaguarda condicional: Solo guarda si está visible y sus dimensiones son válidas
+                ' Salvaguarda condicional: Solo guarda si está visible y sus dimensiones son válidas
                 If PanelRecuperado.Visible AndAlso PanelRecuperado.Width > 50 Then
                     ' Geometry is stored once for all windows, and the last pane saved wins.
                     My.Settings.TaskPaneDockPosition = PanelRecuperado.DockPosition
@@ -994,7 +994,7 @@ Partial Public Class ThisAddIn
                                                        If contenedor.TreeView1.SelectedNode IsNot Nothing AndAlso contenedor.TreeView1.SelectedNode.Name = "HOJA" Then
                                                            Dim textoNodo As String = contenedor.TreeView1.SelectedNode.Text
 
-                                                           ' 2. LA ULTIMA VALIDACION Antes del redibujo forzado
+                                                           ' LA ULTIMA VALIDACION Antes del redibujo forzado
                                                            ' Solo conservamos el texto de la hoja seleccionada si sigue visible;
                                                            ' de lo contrario, pasará vacío
                                                            If contenedor.ExisteHojaFisica(textoNodo) Then
