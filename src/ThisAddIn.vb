@@ -534,8 +534,7 @@ Partial Public Class ThisAddIn
     Private Sub Panel_GeometryChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' sender is only cast. SalvarGeometriaPanel saves the active window's pane, not the
         ' argument.
-        Dim panelActual As CustomTaskPane = DirectCast(sender, CustomTaskPane)
-        SalvarGeometriaPanel(panelActual)
+        SalvarGeometriaPanel(DirectCast(sender, CustomTaskPane))
     End Sub
     ''' <summary>
     ''' Subrutina puente. Evalúa la visibilidad y escribe las coordenadas o geometría en My.Settings
