@@ -467,8 +467,8 @@ Partial Public Class ThisAddIn
 
                     ' The config sheet never triggers a panel reload.
                     If hojaActual.Name = "___ConfigTree" Then Return
-                    Dim wbm As Workbook = DirectCast(hojaActual.Parent, Workbook)
-                    If Funciones.RecargarHojasOnClic Then ActualizarPanelDeLibroEspecifico(wbm)
+                    Dim libro As Workbook = DirectCast(hojaActual.Parent, Workbook)
+                    If Funciones.RecargarHojasOnClic Then ActualizarPanelDeLibroEspecifico(libro)
                 End If
             End If
         Catch ex As Exception
@@ -791,11 +791,11 @@ Partial Public Class ThisAddIn
                 If XlApp.ActiveSheet IsNot Nothing Then
                     ' With a chart sheet active, the cast gives Nothing and the next line throws.
                     ' The count is still updated, but the name and colour keep their old values.
-                    Dim hojaCast As Worksheet = TryCast(XlApp.ActiveSheet, Worksheet)
-                    NombreHojaActiva = hojaCast.Name
+                    Dim hojaActiva As Worksheet = TryCast(XlApp.ActiveSheet, Worksheet)
+                    NombreHojaActiva = hojaActiva.Name
 
                     ' El color se guarda como Object
-                    ColorTabActiva = hojaCast.Tab.Color
+                    ColorTabActiva = hojaActiva.Tab.Color
                 End If
             End If
         Catch
@@ -895,14 +895,14 @@ Partial Public Class ThisAddIn
                 hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                 Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
 
-                Dim historialIndices As New Dictionary(Of String, Integer)
+                Dim indicesActuales As New Dictionary(Of String, Integer)
                 For Each wsActual As Worksheet In Wb.Worksheets
                     ' Saltamos la hoja de base de datos técnica oculta por completo
                     If wsActual.Name = "___ConfigTree" Then Continue For
 
                     ' Add would throw on a duplicate key. Excel sheet names are unique ignoring
                     ' case, so the lowercased keys do not collide.
-                    historialIndices.Add(wsActual.Name.ToLower(), wsActual.Index)
+                    indicesActuales.Add(wsActual.Name.ToLower(), wsActual.Index)
                 Next
                 Application.EnableEvents = False
                 For i = 1 To lastRow
@@ -918,8 +918,8 @@ Partial Public Class ThisAddIn
                     'Reodenamos los nombres de las hojas escanaeados para mantener ordenado en orden de las pestañas la hoja ___configTree
                     If nodosFila.Count > 1 Then
                         Dim nodosOrdenados = nodosFila.OrderBy(Function(h)
-                                                                   If historialIndices.ContainsKey(h.ToLower()) Then
-                                                                       Return historialIndices(h.ToLower())
+                                                                   If indicesActuales.ContainsKey(h.ToLower()) Then
+                                                                       Return indicesActuales(h.ToLower())
                                                                    End If
                                                                    Return 999
                                                                End Function).ToList()
@@ -947,12 +947,12 @@ Partial Public Class ThisAddIn
     ''' <summary>
     ''' Chart sheets and a sheet named exactly ___ConfigTree are left out of the count.
     ''' </summary>
-    Private Function ContarHojasValidasEnLibro(Wba As Workbook) As Integer
+    Private Function ContarHojasValidasEnLibro(Wb As Workbook) As Integer
         Dim contador As Integer = 0
-        If Wba IsNot Nothing Then
+        If Wb IsNot Nothing Then
 
 
-            For Each hoja As Worksheet In Wba.Worksheets
+            For Each hoja As Worksheet In Wb.Worksheets
 
 
                 ' Excluye la hoja oculta
