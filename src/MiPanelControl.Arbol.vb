@@ -66,7 +66,7 @@ Partial Public Class MiPanelControl
                     Dim nombreGrupo As String = ws.Cells(fila, 1).Value
                     If String.IsNullOrEmpty(nombreGrupo) Then Continue For
 
-                    Dim esOculto As String = ws.Cells(fila, 100).Value
+                    Dim esOculto As String = ws.Cells(fila, COLUMNA_CONTROL_VISIBILIDAD).Value
                     Dim esGrupoOculto As Boolean = (esOculto = "1")
                     Dim descripcionGrupo As String = ws.Cells(fila, 2).Value
                     If descripcionGrupo Is Nothing Then descripcionGrupo = ""
@@ -358,7 +358,7 @@ Partial Public Class MiPanelControl
 
                         ' Revisar conjunto de items comunes activando/desactivando quitar color hoja
                         Dim sheetColor As Integer = Convert.ToInt32(CInt(ws.Tab.ColorIndex))
-                        Dim tieneColor As Boolean = Not (sheetColor = -4142)
+                        Dim tieneColor As Boolean = Not (sheetColor = Excel.XlColorIndex.xlColorIndexNone)
                         If esNodoQuebrar Then
                             ItemQuitarColorPestanaHoja.Enabled = tieneColor
                         Else
