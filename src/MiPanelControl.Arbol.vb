@@ -357,7 +357,7 @@ Partial Public Class MiPanelControl
                         End If
 
                         ' Revisar conjunto de items comunes activando/desactivando quitar color hoja
-                        Dim sheetColor As Integer = Convert.ToInt32(CInt(ws.Tab.ColorIndex))
+                        Dim sheetColor As Integer = CInt(ws.Tab.ColorIndex)
                         Dim tieneColor As Boolean = Not (sheetColor = Excel.XlColorIndex.xlColorIndexNone)
                         If esNodoQuebrar Then
                             ItemQuitarColorPestanaHoja.Enabled = tieneColor
