@@ -56,7 +56,7 @@ Partial Public Class MiPanelControl
             ' Comprobar si existe la hoja de configuración, sino no hay árbol anterior que cargar.
             If ExisteHojaFisica("___ConfigTree") Then ws = Wb.Sheets("___ConfigTree")
 
-            Dim nodoAnterior As TreeNode = Nothing
+            Dim nodoASeleccionar As TreeNode = Nothing
             If ws IsNot Nothing Then
                 ' End(xlUp) from the last row finds the last filled cell in column A. If the
                 ' column is empty it returns 1, and that empty row is then skipped.
@@ -83,10 +83,10 @@ Partial Public Class MiPanelControl
                     End If
 
                     ' Añadir la hoja o grupo de hojas si es fisica
-                    Dim columnaInicio As Integer = 3 ' Columna de primera hoja a procesar
-                    Dim nombreHoja As String = ws.Cells(fila, columnaInicio).Value
+                    Dim columnaHoja As Integer = 3 ' Columna de primera hoja a procesar
+                    Dim nombreHoja As String = ws.Cells(fila, columnaHoja).Value
 
-                    Dim coloresCorrectos As New List(Of Object)
+                    Dim coloresPestanas As New List(Of Object)
                     Dim hojasEvaluadas As New List(Of String)
 
                     ' The scan stops at the first empty cell, so any names after a gap in the row
@@ -125,7 +125,7 @@ Partial Public Class MiPanelControl
                                 ' por eso guardamos la referencia del nodo fuera del bucle
                                 If Not String.IsNullOrEmpty(nombreHojaASeleccionar) AndAlso
                                     (nombreHoja.ToLower() = nombreHojaASeleccionar.ToLower()) Then
-                                    nodoAnterior = nodoHoja
+                                    nodoASeleccionar = nodoHoja
                                 End If
                             End If
 
@@ -133,7 +133,7 @@ Partial Public Class MiPanelControl
 
                             ' Colors are gathered from every existing sheet in the row, including
                             ' hidden sheets and sheets that get no node.
-                            coloresCorrectos.Add(currentSheet.Tab.Color)
+                            coloresPestanas.Add(currentSheet.Tab.Color)
 
                             ' Controlar hojas asignadas
                             If Not hojasAsignadas.Contains(nombreHoja.ToLower()) Then
@@ -141,17 +141,17 @@ Partial Public Class MiPanelControl
                             End If
                         End If
 
-                        columnaInicio += 1
-                        nombreHoja = ws.Cells(fila, columnaInicio).Value
+                        columnaHoja += 1
+                        nombreHoja = ws.Cells(fila, columnaHoja).Value
                     End While
 
-                    If Not esGrupoOculto AndAlso coloresCorrectos.Count > 0 Then
+                    If Not esGrupoOculto AndAlso coloresPestanas.Count > 0 Then
                         ' hojas en esa fila
-                        Dim primerColor As Object = coloresCorrectos(0)
+                        Dim primerColor As Object = coloresPestanas(0)
                         Dim todosLosColoresIguales As Boolean = True
 
                         ' Recorrer todos los colores en la lista
-                        For Each colorActual As Object In coloresCorrectos
+                        For Each colorActual As Object In coloresPestanas
                             ' Si algún color no es igual al primero, los colores no son todos iguales
                             If Not colorActual.Equals(primerColor) Then
                                 todosLosColoresIguales = False
@@ -214,7 +214,7 @@ Partial Public Class MiPanelControl
                     ' debemos establecer su referencia dentro del último bucle
                     If Not String.IsNullOrEmpty(nombreHojaASeleccionar) AndAlso
                         wsRestante.Name.ToLower() = nombreHojaASeleccionar.ToLower() Then
-                        nodoAnterior = nodoHoja
+                        nodoASeleccionar = nodoHoja
                     End If
                 End If
             Next wsRestante
@@ -234,10 +234,10 @@ Partial Public Class MiPanelControl
 
             ' Si hay un nodo a seleccionar, lo seleccionamos después de expandir todos los grupos
             ' para que sea visible
-            If nodoAnterior IsNot Nothing Then
-                ultimoNodoHojaSeleccionado = nodoAnterior
-                TreeView1.SelectedNode = nodoAnterior
-                nodoAnterior.EnsureVisible() ' Esto hace que sea visible
+            If nodoASeleccionar IsNot Nothing Then
+                ultimoNodoHojaSeleccionado = nodoASeleccionar
+                TreeView1.SelectedNode = nodoASeleccionar
+                nodoASeleccionar.EnsureVisible() ' Esto hace que sea visible
             End If
 
         Catch ex As Exception
@@ -263,18 +263,18 @@ Partial Public Class MiPanelControl
         ' Sheet nodes keep the sheet name in Tag, while group nodes keep their description there.
         ' For that reason, only nodes that are neither root nor group are treated as sheets.
         If e.Node.Name <> "RAIZ_NODO" And Not e.Node.Name.StartsWith("GRUPO_") Then
-            Dim rutaNodoRelativa As String = e.Node.Tag.ToString
+            Dim nombreHoja As String = e.Node.Tag.ToString
 
             ' Guardar nombre de la última hoja seleccionada
             ' usado para el posicionamiento delante o detrás
             ' y también para posicionar la hoja con el clic derecho tras añadir
             ' una hoja nueva al libro. La hoja añadida debe ser visible
             ' para que pueda ser seleccionada
-            If ExisteHojaFisica(rutaNodoRelativa) Then
-                Dim ws As Excel.Worksheet = libroActual.Sheets(rutaNodoRelativa)
+            If ExisteHojaFisica(nombreHoja) Then
+                Dim ws As Excel.Worksheet = libroActual.Sheets(nombreHoja)
                 If ws.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                     ultimoNodoHojaSeleccionado = e.Node
-                    UltimoNombreHojaVisibleSeleccionado = rutaNodoRelativa
+                    UltimoNombreHojaVisibleSeleccionado = nombreHoja
                 End If
             End If
 
@@ -310,13 +310,13 @@ Partial Public Class MiPanelControl
                 If libroActual Is Nothing Then Exit Sub
 
                 Try
-                    Dim rutaNodoRelativa As String = e.Node.Tag.ToString
+                    Dim nombreHoja As String = e.Node.Tag.ToString
 
-                    Dim ws As Excel.Worksheet = libroActual.Sheets(rutaNodoRelativa)
+                    Dim ws As Excel.Worksheet = libroActual.Sheets(nombreHoja)
                     ' Sheets inside a group and sheets at the root each have their own menu, with
                     ' parallel items. Both sets are picked here so that the configuration below is
                     ' shared.
-                    Dim esNodoQuebrar As Boolean = e.Node.Parent IsNot Nothing AndAlso e.Node.Parent.Name.StartsWith("GRUPO_")
+                    Dim esHojaEnGrupo As Boolean = e.Node.Parent IsNot Nothing AndAlso e.Node.Parent.Name.StartsWith("GRUPO_")
 
                     ' Número de hojas es grande, optimizamos performance:
                     ' Obtener menú, items específicos y items comunes para configurar en bloque
@@ -324,7 +324,7 @@ Partial Public Class MiPanelControl
                     Dim itemHacerVisible As ToolStripItem
                     Dim itemOcultar As ToolStripItem
                     Dim itemsComunes As ToolStripItem()
-                    If esNodoQuebrar Then
+                    If esHojaEnGrupo Then
                         ' Nodo de hoja ESTÁ en un grupo
                         menuHoja = MenuHojas
                         itemHacerVisible = ItemHacerVisibleHoja
@@ -347,10 +347,10 @@ Partial Public Class MiPanelControl
                     ' Si la hoja es visible, activar hoja, mostrar items adecuados y menú
                     If ws.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                         ' Revisar conjunto de items comunes cambiando texto de imprimir hoja (evaluando si es vacía)
-                        Dim textoImprimirHoja As String = If(EstaHojaFisicaVacia(rutaNodoRelativa),
+                        Dim textoImprimirHoja As String = If(EstaHojaFisicaVacia(nombreHoja),
                                                           "Imprimir hoja (hoja vacía)...",
                                                           "Imprimir hoja...")
-                        If esNodoQuebrar Then
+                        If esHojaEnGrupo Then
                             ItemImprimirHoja.Text = textoImprimirHoja
                         Else
                             ItemImprimirHojaSuelta.Text = textoImprimirHoja
@@ -359,7 +359,7 @@ Partial Public Class MiPanelControl
                         ' Revisar conjunto de items comunes activando/desactivando quitar color hoja
                         Dim sheetColor As Integer = CInt(ws.Tab.ColorIndex)
                         Dim tieneColor As Boolean = Not (sheetColor = Excel.XlColorIndex.xlColorIndexNone)
-                        If esNodoQuebrar Then
+                        If esHojaEnGrupo Then
                             ItemQuitarColorPestanaHoja.Enabled = tieneColor
                         Else
                             ItemQuitarColorPestanaHojaSuelta.Enabled = tieneColor
@@ -401,10 +401,10 @@ Partial Public Class MiPanelControl
                 ' Solo procesar si es una hoja real
                 If e.Node.Name = "HOJA" Then
                     Try
-                        Dim rutaNodoRelativa As String = e.Node.Tag.ToString
+                        Dim nombreHoja As String = e.Node.Tag.ToString
 
-                        If libroActual IsNot Nothing AndAlso ExisteHojaFisica(rutaNodoRelativa) Then
-                            Dim ws As Excel.Worksheet = libroActual.Sheets(rutaNodoRelativa)
+                        If libroActual IsNot Nothing AndAlso ExisteHojaFisica(nombreHoja) Then
+                            Dim ws As Excel.Worksheet = libroActual.Sheets(nombreHoja)
                             ' Optimizacon: comprobamos si no oculta antes de activar
                             If ws.Visible = Excel.XlSheetVisibility.xlSheetVisible Then
                                 ' The flag is lowered around Activate so that the sheet-activation
@@ -631,12 +631,12 @@ Partial Public Class MiPanelControl
             SincronizarOrdenDePestañasEnExcel("")
             RecargarHojasOnClic = True
 
-            Dim ws2 As Excel.Worksheet = libroActual.Sheets(nombreHoja)
+            Dim hojaMovida As Excel.Worksheet = libroActual.Sheets(nombreHoja)
             ' Gives the moved sheet the group's shared tab color only when the group had one.
             If colorOriginalPestanaHoja <> SystemColors.WindowText Then
-                ws2.Tab.Color = ColorTranslator.ToOle(colorOriginalPestanaHoja)
+                hojaMovida.Tab.Color = ColorTranslator.ToOle(colorOriginalPestanaHoja)
             End If
-            ws2.Activate()
+            hojaMovida.Activate()
 
         Catch ex As Exception
             MessageBox.Show("Error al reasignar la hoja de grupo: " & ex.Message, "Error")

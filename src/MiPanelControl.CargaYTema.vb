@@ -295,11 +295,11 @@ Partial Public Class MiPanelControl
             ElseIf NodoActual.Name = "HOJA" AndAlso ExisteHojaFisica(NodoActual.Tag.ToString()) Then
                 ' The Tag is the key into libroActual.Sheets. A node whose sheet was renamed or
                 ' deleted keeps its icon.
-                Dim xlWorksheetr As Worksheet = libroActual.Sheets(NodoActual.Tag)
-                If xlWorksheetr.Visible = XlSheetVisibility.xlSheetVisible Then
+                Dim hojaNodo As Worksheet = libroActual.Sheets(NodoActual.Tag)
+                If hojaNodo.Visible = XlSheetVisibility.xlSheetVisible Then
                     NodoActual.ImageIndex = Funciones.Indice_icono_hoja
                     NodoActual.SelectedImageIndex = Funciones.Indice_icono_hoja
-                ElseIf xlWorksheetr.Visible = XlSheetVisibility.xlSheetHidden Then
+                ElseIf hojaNodo.Visible = XlSheetVisibility.xlSheetHidden Then
                     If MostrarHojasOcultasEnArbol = True Then
                         NodoActual.ImageIndex = Funciones.Indice_icono_hoja_oculta
                         NodoActual.SelectedImageIndex = Funciones.Indice_icono_hoja_oculta
