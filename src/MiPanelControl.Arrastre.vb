@@ -442,7 +442,7 @@ Partial Public Class MiPanelControl
                     If descGrupo Is Nothing Then descGrupo = ""
                     Dim hojasDelGrupo As New List(Of String)
 
-                    ' Paso 2.1: Capturar las hojas dinámicamente
+                    ' Capturar las hojas dinámicamente
                     Dim keyLook As Integer = 3
                     While hojaConfig.Cells(r, keyLook).Value IsNot Nothing
                         Dim nombreHojaEnFila As String = CStr(hojaConfig.Cells(r, keyLook).Value)
