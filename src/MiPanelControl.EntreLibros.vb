@@ -300,9 +300,7 @@ Partial Public Class MiPanelControl
     ' se apliquen los cambios de visibilidad de las pestañas de manera forzada.
 
     Private Sub MiPanelControl_GotFocus(sender As Object, e As EventArgs) Handles Me.GotFocus
-        Dim configuracion = My.Settings.MostrarBarraPestaEx
-
-        If configuracion = True Then
+        If My.Settings.MostrarBarraPestaEx = True Then
             ControlarVisibilidadPestañasEnTodasLasVentanas(True)
         Else
             ControlarVisibilidadPestañasEnTodasLasVentanas(False)

@@ -78,8 +78,6 @@ Partial Public Class MiPanelControl
                 Return
             End If
 
-            Dim NuevoNombre2 = nuevoNombre.Trim()
-
             Try
                 ' Actualizar el texto en la hoja oculta
                 Dim hojaOculta = ObtenerOCrearHojaOculta(libroActual)
