@@ -6,31 +6,31 @@ Partial Public Class MiPanelControl
     Inherits UserControl
 
     Private Sub TreeView1_ItemDrag(sender As Object, e As ItemDragEventArgs) Handles TreeView1.ItemDrag
-        Dim nodeArrastrado As TreeNode = CType(e.Item, TreeNode)
-        If nodeArrastrado Is Nothing Then Exit Sub
+        Dim nodoArrastrado As TreeNode = CType(e.Item, TreeNode)
+        If nodoArrastrado Is Nothing Then Exit Sub
 
         Try
             ' DoDragDrop does not return until the drop finishes, so the flag stays set for the
             ' whole drag. The Finally clears it afterwards.
             arrastrandoNodo = True ' Encendemos la bandera al empezar el arrastre
 
-            If nodeArrastrado.Name.StartsWith("GRUPO_") Then
+            If nodoArrastrado.Name.StartsWith("GRUPO_") Then
                 ' 1. Arrastre de grupo: solo se permite mover
-                TreeView1.DoDragDrop(nodeArrastrado, DragDropEffects.Move)
-            ElseIf nodeArrastrado.Name = "HOJA" Then
+                TreeView1.DoDragDrop(nodoArrastrado, DragDropEffects.Move)
+            ElseIf nodoArrastrado.Name = "HOJA" Then
                 ' Hidden sheets are recognised only by their tree icon.
-                Dim esHojaOculta As Boolean = (nodeArrastrado.ImageIndex = Funciones.Indice_icono_hoja_oculta)
+                Dim esHojaOculta As Boolean = (nodoArrastrado.ImageIndex = Funciones.Indice_icono_hoja_oculta)
 
                 ' 2. Arrastre de hoja: se ofrece el nodo y el texto "LIBRO|HOJA"
                 If Not esHojaOculta Then
                     Dim dataObject As New DataObject()
                     ' The TreeNode format is for moves inside this panel.
-                    dataObject.SetData(GetType(TreeNode), nodeArrastrado)
+                    dataObject.SetData(GetType(TreeNode), nodoArrastrado)
 
                     ' This produces, for example, "Libro1.xlsx|Hoja2". The text lets other panels
                     ' and workbooks accept the sheet.
-                    Dim rutaFormule = Me.libroActual.Name & "|" & nodeArrastrado.Text
-                    dataObject.SetData(DataFormats.Text, rutaFormule)
+                    Dim textoLibroHoja = Me.libroActual.Name & "|" & nodoArrastrado.Text
+                    dataObject.SetData(DataFormats.Text, textoLibroHoja)
 
                     ' Disparamos el arrastre permitiendo copiar o mover
                     TreeView1.DoDragDrop(dataObject, DragDropEffects.Copy Or DragDropEffects.Move)
@@ -80,16 +80,16 @@ Partial Public Class MiPanelControl
     End Sub
 
 
-    ' Método auxiliar: busca el nodo visible que ocupa la coordenada vertical mouseXy
-    Private Function ObtenerNodoPorCoordenadaY(mouseXy As Integer) As TreeNode
+    ' Método auxiliar: busca el nodo visible que ocupa la coordenada vertical coordenadaY
+    Private Function ObtenerNodoPorCoordenadaY(coordenadaY As Integer) As TreeNode
         Try
 
             For Each nodo As TreeNode In TreeView1.Nodes
-                If mouseXy >= nodo.Bounds.Y AndAlso mouseXy <= (nodo.Bounds.Y + nodo.Bounds.Height) Then
+                If coordenadaY >= nodo.Bounds.Y AndAlso coordenadaY <= (nodo.Bounds.Y + nodo.Bounds.Height) Then
                     Return nodo
                 End If
                 If nodo.IsExpanded AndAlso nodo.Nodes.Count > 0 Then
-                    Dim hijo As TreeNode = BuscarHijoPorCoordenadaYRecursivo(nodo.Nodes, mouseXy)
+                    Dim hijo As TreeNode = BuscarHijoPorCoordenadaYRecursivo(nodo.Nodes, coordenadaY)
                     If hijo IsNot Nothing Then Return hijo
                 End If
             Next
@@ -99,13 +99,13 @@ Partial Public Class MiPanelControl
         Return Nothing
     End Function
 
-    Private Function BuscarHijoPorCoordenadaYRecursivo(coleccion As TreeNodeCollection, mouseXy As Integer) As TreeNode
+    Private Function BuscarHijoPorCoordenadaYRecursivo(coleccion As TreeNodeCollection, coordenadaY As Integer) As TreeNode
         For Each nodo As TreeNode In coleccion
-            If mouseXy >= nodo.Bounds.Y AndAlso mouseXy <= (nodo.Bounds.Y + nodo.Bounds.Height) Then
+            If coordenadaY >= nodo.Bounds.Y AndAlso coordenadaY <= (nodo.Bounds.Y + nodo.Bounds.Height) Then
                 Return nodo
             End If
             If nodo.IsExpanded AndAlso nodo.Nodes.Count > 0 Then
-                Dim enc As TreeNode = BuscarHijoPorCoordenadaYRecursivo(nodo.Nodes, mouseXy)
+                Dim enc As TreeNode = BuscarHijoPorCoordenadaYRecursivo(nodo.Nodes, coordenadaY)
                 If enc IsNot Nothing Then Return enc
             End If
         Next
@@ -115,18 +115,18 @@ Partial Public Class MiPanelControl
 
     Private Sub TreeView1_DragDrop(sender As Object, e As DragEventArgs) Handles TreeView1.DragDrop
         Try
-            Dim soltadoEnLaMitadInferiorDestino As Boolean = False
+            Dim soltadoEnLaMitadSuperiorDestino As Boolean = False
 
             ' =====================================================================================
             ' CASO 1: SOLTADO EXTERNO - HOJA PROVENIENTE DE OTRO LIBRO
             ' =====================================================================================
             If e.Data.GetDataPresent(DataFormats.Text) Then
-                Dim datosRecibidosChecks As String = CType(e.Data.GetData(DataFormats.Text), String)
+                Dim datosRecibidos As String = CType(e.Data.GetData(DataFormats.Text), String)
                 ' Si contiene el separador "LIBRO|HOJA" proviene de un arrastre de hoja
-                If datosRecibidosChecks.Contains("|") Then
+                If datosRecibidos.Contains("|") Then
                     ' Workbook names come from Windows file names, which cannot contain "|". So
                     ' part 0 is always the whole workbook name.
-                    Dim partes() As String = datosRecibidosChecks.Split("|"c)
+                    Dim partes() As String = datosRecibidos.Split("|"c)
                     Dim libroOrigen As String = partes(0)
 
                     ' Solo se procesa aquí si la hoja proviene de un libro distinto al activo
@@ -143,7 +143,7 @@ Partial Public Class MiPanelControl
 
                         If nodoDestino IsNot Nothing Then
                             Dim mitadDestino As Integer = nodoDestino.Bounds.Y + nodoDestino.Bounds.Height \ 2
-                            soltadoEnLaMitadInferiorDestino = (puntoLocalExterno.Y < mitadDestino)
+                            soltadoEnLaMitadSuperiorDestino = (puntoLocalExterno.Y < mitadDestino)
 
                             If nodoDestino.Name = "HOJA" Then
                                 nombreHojaDestino = nodoDestino.Tag.ToString()
@@ -161,7 +161,7 @@ Partial Public Class MiPanelControl
                         End If
 
                         Me.BeginInvoke(Sub()
-                                           ProcesarInyeccionDeHojaInterLibros(datosRecibidosChecks, destinoEsGrupo, idGrupoDestino, nombreHojaDestino, soltadoEnLaMitadInferiorDestino)
+                                           ProcesarInyeccionDeHojaInterLibros(datosRecibidos, destinoEsGrupo, idGrupoDestino, nombreHojaDestino, soltadoEnLaMitadSuperiorDestino)
                                        End Sub)
 
                         arrastrandoNodo = False
@@ -186,7 +186,7 @@ Partial Public Class MiPanelControl
             If nodoArrastrado Is Nothing Then Exit Sub
             ' For sheet nodes, Tag holds the sheet name, while Text is what the tree shows.
             Dim nombreHojaRecibida As String = nodoArrastrado.Tag.ToString()
-            soltadoEnLaMitadInferiorDestino = False
+            soltadoEnLaMitadSuperiorDestino = False
 
 
             ' ----------------------------------------------------------------------------------------------------------
@@ -202,20 +202,20 @@ Partial Public Class MiPanelControl
                 ' AndAlso binds tighter than OrElse. This runs when the target is a different
                 ' group, or when there is no target node at all.
                 If nodoSoltado IsNot Nothing AndAlso nodoSoltado.Name.StartsWith("GRUPO_") AndAlso nodoSoltado IsNot nodoArrastrado OrElse nodoSoltado Is Nothing Then
-                    soltadoEnLaMitadInferiorDestino = False
+                    soltadoEnLaMitadSuperiorDestino = False
                     Dim nombreGrupoDestinoBase As String = ""
                     If nodoSoltado IsNot Nothing Then
                         ' Integer division binds before the addition, so this is Y + Height\2. For
                         ' Y=40 and Height=18 it gives 49. A pointer above that line inserts before
                         ' the target.
-                        Dim mitadInferior As Integer = nodoSoltado.Bounds.Y + nodoSoltado.Bounds.Height \ 2
-                        soltadoEnLaMitadInferiorDestino = (puntoLocalTree.Y < mitadInferior)
+                        Dim mitadDestino As Integer = nodoSoltado.Bounds.Y + nodoSoltado.Bounds.Height \ 2
+                        soltadoEnLaMitadSuperiorDestino = (puntoLocalTree.Y < mitadDestino)
                         nombreGrupoDestinoBase = nodoSoltado.Text
                     Else
 
                         nombreGrupoDestinoBase = ""
                     End If
-                    ReordenarFilasDeGruposEnRAM(nodoArrastrado.Text, nombreGrupoDestinoBase, soltadoEnLaMitadInferiorDestino)
+                    ReordenarFilasDeGruposEnRAM(nodoArrastrado.Text, nombreGrupoDestinoBase, soltadoEnLaMitadSuperiorDestino)
                     ' The flag stays False only while the tabs are synchronised and is set back to
                     ' True right after.
                     Funciones.RecargarHojasOnClic = False
@@ -231,11 +231,11 @@ Partial Public Class MiPanelControl
 
 
             If nodoSoltado IsNot Nothing Then
-                Dim mitadInferior As Integer = nodoSoltado.Bounds.Y + nodoSoltado.Bounds.Height \ 2
+                Dim mitadDestino As Integer = nodoSoltado.Bounds.Y + nodoSoltado.Bounds.Height \ 2
                 ' A pointer in the upper half of the target node means the moved item goes before
                 ' it.
-                If puntoLocalTree.Y < mitadInferior Then
-                    soltadoEnLaMitadInferiorDestino = True
+                If puntoLocalTree.Y < mitadDestino Then
+                    soltadoEnLaMitadSuperiorDestino = True
                 End If
 
                 ' ----------------------------------------------------------------------------------------------------------
@@ -244,13 +244,13 @@ Partial Public Class MiPanelControl
                 If nodoSoltado.Name = "HOJA" AndAlso Not nodoSoltado Is nodoArrastrado Then
 
                     Dim grupoDestino As TreeNode = nodoSoltado.Parent
-                    Dim hdest = nodoSoltado.Tag.ToString()
+                    Dim nombreHojaDestino = nodoSoltado.Tag.ToString()
 
                     If grupoDestino IsNot Nothing AndAlso grupoDestino.Name.StartsWith("GRUPO_") Then
 
                         ' Inside a group, the sheet is placed beside the target sheet. The tab
                         ' order then comes from the sync below.
-                        Me.MoverHojaDeGrupoEnExcel(nombreHojaRecibida, grupoDestino.Text, hdest, soltadoEnLaMitadInferiorDestino)
+                        Me.MoverHojaDeGrupoEnExcel(nombreHojaRecibida, grupoDestino.Text, nombreHojaDestino, soltadoEnLaMitadSuperiorDestino)
 
                         If grupoDestino.ForeColor <> Drawing.Color.Empty Then
                             colorDestinoFinal = grupoDestino.ForeColor
@@ -262,8 +262,8 @@ Partial Public Class MiPanelControl
 
                         ' The target sheet is ungrouped. The dragged sheet leaves all groups, and
                         ' its tab is moved next to the target before the full sync.
-                        Me.MoverHojaDeGrupoEnExcel(nombreHojaRecibida, "", hdest, soltadoEnLaMitadInferiorDestino)
-                        OrdenarPestañasAlSoltarEnHoja(nombreHojaRecibida, hdest, soltadoEnLaMitadInferiorDestino)
+                        Me.MoverHojaDeGrupoEnExcel(nombreHojaRecibida, "", nombreHojaDestino, soltadoEnLaMitadSuperiorDestino)
+                        OrdenarPestañasAlSoltarEnHoja(nombreHojaRecibida, nombreHojaDestino, soltadoEnLaMitadSuperiorDestino)
 
                     End If
 
@@ -281,7 +281,7 @@ Partial Public Class MiPanelControl
                     ' the sheet is only taken out of its group.
                     Dim destinoEsElPrimerNodoDelArbol As Boolean = (nodoSoltado.Index = 0 AndAlso nodoSoltado.Parent Is Nothing)
 
-                    If soltadoEnLaMitadInferiorDestino AndAlso destinoEsElPrimerNodoDelArbol Then
+                    If soltadoEnLaMitadSuperiorDestino AndAlso destinoEsElPrimerNodoDelArbol Then
                         Me.MoverHojaDeGrupoEnExcel(nombreHojaRecibida, "", nodoSoltado.Text, False)
                     Else
                         ' No reference sheet is given, so the sheet goes to the end of the group.
@@ -443,16 +443,16 @@ Partial Public Class MiPanelControl
                     Dim hojasDelGrupo As New List(Of String)
 
                     ' Capturar las hojas dinámicamente
-                    Dim keyLook As Integer = 3
-                    While hojaConfig.Cells(r, keyLook).Value IsNot Nothing
-                        Dim nombreHojaEnFila As String = CStr(hojaConfig.Cells(r, keyLook).Value)
+                    Dim columna As Integer = 3
+                    While hojaConfig.Cells(r, columna).Value IsNot Nothing
+                        Dim nombreHojaEnFila As String = CStr(hojaConfig.Cells(r, columna).Value)
                         ' The moved sheet is dropped from every group (case-insensitive) before it
                         ' is re-inserted. A sheet therefore ends up in at most one group, or in
                         ' none when no destination group is given.
                         If nombreHojaEnFila.ToLower() <> nombreHoja.ToLower() Then
                             hojasDelGrupo.Add(nombreHojaEnFila)
                         End If
-                        keyLook += 1
+                        columna += 1
                     End While
 
                     ' A repeated group name in column A makes Add throw. This happens before
@@ -630,9 +630,9 @@ Partial Public Class MiPanelControl
                     ' of this sheet stops there, so a gap would hide the sheets after it.
                     While hojaConfig.Cells(r, c).Value IsNot Nothing
 
-                        Dim codigoHojaFila As String = CStr(hojaConfig.Cells(r, c).Value)
+                        Dim nombreHojaEnFila As String = CStr(hojaConfig.Cells(r, c).Value)
 
-                        If codigoHojaFila.ToLower() = nombreHojaBorrada.ToLower() Then
+                        If nombreHojaEnFila.ToLower() = nombreHojaBorrada.ToLower() Then
                             ' Capturamos el rango de la celda encontrada
                             rangoHojaBorrada = CType(hojaConfig.Cells(r, c), EXCEL.Range)
                             ' Inside a While, Exit For leaves the outer row loop directly. It
