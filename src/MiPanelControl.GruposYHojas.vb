@@ -11,7 +11,7 @@ Partial Public Class MiPanelControl
         
         Dim mensaje As String
         Dim Titulo = "Eliminar grupo"
-        Dim iconName As MessageBoxIcon
+        Dim icono As MessageBoxIcon
         
         If nodoGrupo.Nodes.Count > 0 Then
             If nodoGrupo.Nodes.Count = 1 Then
@@ -21,13 +21,13 @@ Partial Public Class MiPanelControl
                 mensaje = $"El grupo '{nodoGrupo.Text}' contiene {nodoGrupo.Nodes.Count} hojas agrupadas." & vbCrLf & vbCrLf & _
                           "¿Está seguro de que desea eliminar el grupo? Las hojas NO se borrarán de Excel, pero se sacarán del grupo y volverán a la raíz."
             End If
-            iconName = MessageBoxIcon.Exclamation
+            icono = MessageBoxIcon.Exclamation
         Else
             mensaje = $"¿Está seguro de que desea eliminar el grupo vacío '{nodoGrupo.Text}'?"
-            iconName = MessageBoxIcon.Question
+            icono = MessageBoxIcon.Question
         End If
 
-        Dim respuesta As DialogResult = MessageBox.Show(mensaje, Titulo, MessageBoxButtons.YesNo, iconName)
+        Dim respuesta As DialogResult = MessageBox.Show(mensaje, Titulo, MessageBoxButtons.YesNo, icono)
 
         If respuesta = DialogResult.Yes Then
             Try
@@ -214,14 +214,14 @@ Partial Public Class MiPanelControl
         ' occurrence in the registry is renamed.
         For f As Integer = 1 To ultimaFila
             Dim C As Integer = 3
-            Dim c1 As Excel.Range = hojaOculta.Cells(f, C)
-            Do While c1.Value IsNot Nothing
-                If CStr(c1.Value).ToLower() = nombreActual.ToLower() Then
-                    c1.Value = "'" & nuevoNombre
+            Dim celda As Excel.Range = hojaOculta.Cells(f, C)
+            Do While celda.Value IsNot Nothing
+                If CStr(celda.Value).ToLower() = nombreActual.ToLower() Then
+                    celda.Value = "'" & nuevoNombre
                     Exit For
                 End If
                 C += 1
-                c1 = hojaOculta.Cells(f, C)
+                celda = hojaOculta.Cells(f, C)
             Loop
         Next
 
