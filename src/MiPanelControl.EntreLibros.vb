@@ -25,18 +25,18 @@ Partial Public Class MiPanelControl
             Dim nombreHojaOrigen = partes(1)
 
             Dim app = libroActual.Application
-            Dim wbF As Excel.Workbook = Nothing
+            Dim libroOrigen As Excel.Workbook = Nothing
 
             For Each wb As Excel.Workbook In app.Workbooks
                 ' Case-insensitive, and the first open workbook that matches is used.
                 If wb.Name.ToLower() = nombreLibroOrigen.ToLower() Then
-                    wbF = wb
+                    libroOrigen = wb
                     Exit For
                 End If
             Next
 
             ' If the source workbook has been closed since the copy, this exits silently.
-            If wbF Is Nothing Then Return False
+            If libroOrigen Is Nothing Then Return False
 
             app.ScreenUpdating = False
             app.DisplayAlerts = False
@@ -44,7 +44,7 @@ Partial Public Class MiPanelControl
             ' an error.
             RecargarHojasOnClic = False
 
-            Dim hojaFuente As Excel.Worksheet = wbF.Sheets(nombreHojaOrigen)
+            Dim hojaFuente As Excel.Worksheet = libroOrigen.Sheets(nombreHojaOrigen)
             ' The free name is worked out before the copy, so the copy's own arrival cannot
             ' count as a clash.
             Dim nombreFinal As String = nombreHojaOrigen
@@ -62,28 +62,28 @@ Partial Public Class MiPanelControl
 
             ' The copy is taken by its position next to the anchor: a copy of a hidden sheet is
             ' not activated by Excel.
-            Dim actSheet As Excel.Worksheet
+            Dim hojaCopia As Excel.Worksheet
             If hojaAncla IsNot Nothing Then
                 If insertarAntes Then
                     hojaFuente.Copy(Before:=hojaAncla)
-                    actSheet = libroActual.Sheets(hojaAncla.Index - 1)
+                    hojaCopia = libroActual.Sheets(hojaAncla.Index - 1)
                 Else
                     hojaFuente.Copy(After:=hojaAncla)
-                    actSheet = libroActual.Sheets(hojaAncla.Index + 1)
+                    hojaCopia = libroActual.Sheets(hojaAncla.Index + 1)
                 End If
             Else
                 hojaFuente.Copy(After:=libroActual.Sheets(libroActual.Sheets.Count))
-                actSheet = libroActual.Sheets(libroActual.Sheets.Count)
+                hojaCopia = libroActual.Sheets(libroActual.Sheets.Count)
             End If
 
-            actSheet.Name = nombreFinal
+            hojaCopia.Name = nombreFinal
             ' Forced visible whatever the source sheet's visibility.
-            actSheet.Visible = Excel.XlSheetVisibility.xlSheetVisible
+            hojaCopia.Visible = Excel.XlSheetVisibility.xlSheetVisible
 
             If caerEnGrupo AndAlso filaGrupoDestino > 0 Then
                 ' In this sheet, a group's child sheet names start at column 3 of its row.
                 Dim wsCfg As Excel.Worksheet = libroActual.Sheets("___ConfigTree")
-                Dim estVis = wsCfg.Visible
+                Dim visibilidadOriginal = wsCfg.Visible
                 ' The saved visibility is restored only at the end of this block; an exception
                 ' before then leaves the sheet xlSheetHidden.
                 wsCfg.Visible = Excel.XlSheetVisibility.xlSheetHidden
@@ -117,18 +117,18 @@ Partial Public Class MiPanelControl
 
                 ' Searches leftward from the last column, so cells beyond a gap are cleared
                 ' too. An empty row lands on column 1 and skips the clear.
-                Dim uCol As Integer = wsCfg.Cells(filaGrupoDestino, wsCfg.Columns.Count).End(Excel.XlDirection.xlToLeft).Column
-                If uCol >= 3 Then
-                    wsCfg.Range(wsCfg.Cells(filaGrupoDestino, 3), wsCfg.Cells(filaGrupoDestino, uCol)).ClearContents()
+                Dim ultimaColumna As Integer = wsCfg.Cells(filaGrupoDestino, wsCfg.Columns.Count).End(Excel.XlDirection.xlToLeft).Column
+                If ultimaColumna >= 3 Then
+                    wsCfg.Range(wsCfg.Cells(filaGrupoDestino, 3), wsCfg.Cells(filaGrupoDestino, ultimaColumna)).ClearContents()
                 End If
                 ' Rewrites the whole list from column 3 so the names stay contiguous for the
                 ' reading loop above.
-                Dim colOff As Integer = 3
-                For Each dI As String In hijos
-                    wsCfg.Cells(filaGrupoDestino, colOff).Value = "'" & dI
-                    colOff += 1
+                Dim columna As Integer = 3
+                For Each nombreHijo As String In hijos
+                    wsCfg.Cells(filaGrupoDestino, columna).Value = "'" & nombreHijo
+                    columna += 1
                 Next
-                wsCfg.Visible = estVis
+                wsCfg.Visible = visibilidadOriginal
             End If
 
             RecargarHojasOnClic = True
@@ -140,12 +140,12 @@ Partial Public Class MiPanelControl
             ' Passing through the source workbook and DoEvents before coming back leaves
             ' libroActual and the new sheet active.
             libroActual.Activate()
-            actSheet.Activate()
-            If wbF IsNot Nothing Then
-                wbF.Activate()
+            hojaCopia.Activate()
+            If libroOrigen IsNot Nothing Then
+                libroOrigen.Activate()
                 Application.DoEvents()
                 libroActual.Activate()
-                actSheet.Activate()
+                hojaCopia.Activate()
             End If
             Return True
         Catch ex As Exception
@@ -175,12 +175,12 @@ Partial Public Class MiPanelControl
         If Me.TreeView1.SelectedNode IsNot Nothing AndAlso Me.TreeView1.SelectedNode.Name.StartsWith("GRUPO_") Then
             If String.IsNullOrEmpty(PortapapelesMTSM) Then Exit Sub
 
-            Dim nodoG = Me.TreeView1.SelectedNode
+            Dim nodoGrupo = Me.TreeView1.SelectedNode
             ' A group node is named "GRUPO_<row>"; for example "GRUPO_7" targets config row 7.
-            Dim fG = Convert.ToInt32(nodoG.Name.Replace("GRUPO_", ""))
+            Dim filaGrupo = Convert.ToInt32(nodoGrupo.Name.Replace("GRUPO_", ""))
 
             ' Inyección directa a la carpeta
-            ProcesarInyeccionDeHojaInterLibros(PortapapelesMTSM, True, fG, "", False)
+            ProcesarInyeccionDeHojaInterLibros(PortapapelesMTSM, True, filaGrupo, "", False)
         End If
     End Sub
     Private Sub ItemPegarEnRaiz_Click(sender As Object, e As EventArgs) Handles ItemPegarEnRaiz.Click
@@ -196,7 +196,7 @@ Partial Public Class MiPanelControl
         If libroActual Is Nothing Then Exit Sub
         ' The target group comes from the current tree selection, not from which menu
         ' item was used; both import items reach this method the same way.
-        Dim nodoG = Me.TreeView1.SelectedNode
+        Dim nodoSeleccionado = Me.TreeView1.SelectedNode
         Dim app = libroActual.Application
         Dim libroTemp As Excel.Workbook = Nothing
 
@@ -225,7 +225,7 @@ Partial Public Class MiPanelControl
                 ' copies.
                 app.ScreenUpdating = True
 
-                Dim hSelec As New List(Of String)
+                Dim hojasSeleccionadas As New List(Of String)
                 Using frm As New FrmImportarOpciones()
                     frm.LstHojasImportar.Items.Clear()
                     ' Each click toggles an item, so several sheets can be picked without
@@ -236,7 +236,7 @@ Partial Public Class MiPanelControl
                     Next
                     If frm.ShowDialog() = DialogResult.OK Then
                         For Each it In frm.LstHojasImportar.SelectedItems
-                            hSelec.Add(it.ToString())
+                            hojasSeleccionadas.Add(it.ToString())
                         Next
                     Else
                         libroTemp.Close(SaveChanges:=False)
@@ -244,27 +244,27 @@ Partial Public Class MiPanelControl
                     End If
                 End Using
 
-                If hSelec.Count = 0 Then
+                If hojasSeleccionadas.Count = 0 Then
                     libroTemp.Close(SaveChanges:=False) : Exit Sub
                 End If
 
                 app.ScreenUpdating = False
-                Dim cG As Boolean = False
-                Dim iG As Integer = 0
+                Dim caerEnGrupo As Boolean = False
+                Dim filaGrupoDestino As Integer = 0
 
-                If nodoG IsNot Nothing AndAlso nodoG.Name.StartsWith("GRUPO_") Then
-                    cG = True
-                    iG = Convert.ToInt32(nodoG.Name.Replace("GRUPO_", ""))
+                If nodoSeleccionado IsNot Nothing AndAlso nodoSeleccionado.Name.StartsWith("GRUPO_") Then
+                    caerEnGrupo = True
+                    filaGrupoDestino = Convert.ToInt32(nodoSeleccionado.Name.Replace("GRUPO_", ""))
                 End If
 
                 Dim contExito As Integer = 0
                 ' Sheets are copied in selection order. Each one is appended after the
                 ' previous, so the picked order is kept both in the tabs and in the group row.
-                For Each hCur In hSelec
+                For Each nombreHoja In hojasSeleccionadas
                     ' Inyección posicional secuencial para el bulto completo
-                    Dim toPaste As String = libroTemp.Name & "|" & hCur
+                    Dim toPaste As String = libroTemp.Name & "|" & nombreHoja
                     ' Only the sheets actually copied are counted.
-                    If ProcesarInyeccionDeHojaInterLibros(toPaste, cG, iG, "", False) Then contExito += 1
+                    If ProcesarInyeccionDeHojaInterLibros(toPaste, caerEnGrupo, filaGrupoDestino, "", False) Then contExito += 1
                 Next
 
                 ' Closed only after all copies, since each copy reads from this open workbook.
