@@ -34,7 +34,6 @@ Partial Public Class MiPanelControl
                 End If
 
             ElseIf nodo.Name = "HOJA" Then
-                ' INICIO OJO ADV coloreando pestaña, ocultando pestaña
                 Dim hojaActual As Worksheet = CType(Me.libroActual.Sheets(nodo.Tag), Worksheet)
 
                 ' Only xlSheetVisible counts as visible; hidden and very hidden sheets both get
@@ -50,7 +49,6 @@ Partial Public Class MiPanelControl
                 Else
                     lblDescripcion.Text = "Hoja '" & hojaActual.Name & "' con la visibilidad oculta en Excel. Haga clic derecho para ver más opciones."
                 End If
-                ' FIN OJO ADV coloreando pestaña, ocultando pestaña
             Else
                 lblDescripcion.Text = "Cree un nuevo grupo (carpeta), seleccione uno para ver su descripción o haga clic derecho para ver más opciones."
             End If
@@ -80,7 +78,7 @@ Partial Public Class MiPanelControl
         Dim nuevaDesc As String
 
         If EditarQuitar = "Editar" Then
-            ' 1. Pedir la nueva descripción
+            ' Pedir la nueva descripción
             nuevaDesc = InputBox(
                 "Ingrese los comentarios o descripción para el grupo '" & nombreNodo & "'." & vbCrLf & vbCrLf &
                 "Tenga en cuenta que esta descripción se guarda en el archivo y podrá ser vista por otros usuarios que usen esta aplicación: ",
@@ -103,7 +101,7 @@ Partial Public Class MiPanelControl
 
 
         Try
-            ' 2. BUSCAR Y GUARDAR EN LA HOJA OCULTA
+            ' BUSCAR Y GUARDAR EN LA HOJA OCULTA
             Dim wsConfig As Worksheet = ObtenerOCrearHojaOculta(Me.libroActual)
             ' The last used row of column A is found by jumping up from the sheet's final row. If
             ' column A is empty this gives 1, so row 1 is still checked.
@@ -127,7 +125,7 @@ Partial Public Class MiPanelControl
                     ' catch leaves the in-memory description as it was.
                     nodo.Tag = nuevaDesc ' Actualizamos el tag oculto en memoria
 
-                    ' 3. ACTUALIZAMOS EL LABEL VISUALMENTE
+                    ' ACTUALIZAMOS EL LABEL VISUALMENTE
                     ActualizarEtiquetaDescripcion(nodo)
 
                     Exit For ' Salimos del ciclo una vez encontrado y actualizado el nodo
@@ -169,13 +167,13 @@ Partial Public Class MiPanelControl
     Private Sub ItemEliminarTodasLasCarpetas_Click(sender As Object, e As EventArgs) Handles ItemEliminarTodasLasCarpetas.Click
         If Me.libroActual Is Nothing Then Return
 
-        ' 1. Pedir confirmación principal al usuario
+        ' Pedir confirmación principal al usuario
         Dim resultado As DialogResult = MessageBox.Show("¿Está seguro de que desea eliminar TODOS los grupos (carpetas) creados?" & vbCrLf & vbCrLf & "Las hojas internas no se borrarán, solo se sacarán de sus grupos y quedarán sueltas, pero esta acción no se puede deshacer.", "Confirmar eliminación masiva", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
 
         If resultado <> DialogResult.Yes Then Return
 
         Try
-            ' 2. Desactivamos la actualización de pantalla y las alertas mientras se elimina la configuración
+            ' Desactivamos la actualización de pantalla y las alertas mientras se elimina la configuración
             Me.libroActual.Application.ScreenUpdating = False
             ' With alerts off, Delete removes the sheet without Excel's confirmation prompt, which
             ' would otherwise block the panel waiting for the user.
@@ -185,7 +183,7 @@ Partial Public Class MiPanelControl
             ' the Finally).
             Funciones.RecargarHojasOnClic = False
 
-            ' 3. Eliminamos la hoja oculta de configuración con todos los grupos
+            ' Eliminamos la hoja oculta de configuración con todos los grupos
             Dim wsConfig As Worksheet = Me.libroActual.Sheets("___ConfigTree")
             ' Excel refuses to delete a very hidden sheet, so the config sheet is set to plain
             ' hidden first; the delete then works whichever visibility it had.
@@ -230,13 +228,11 @@ Partial Public Class MiPanelControl
         Try
 
             If TreeView1.Nodes.Count > 0 Then
-                'OJO FIX 008 CORREGIR CTRL+CV DE GRUPOS OK
                 If String.IsNullOrEmpty(PortapapelesMTSM) Then
                     ItemPegarEnRaiz.Enabled = False
                 Else
                     ItemPegarEnRaiz.Enabled = True
                 End If
-                'FIN OJO FIX 008 CORREGIR CTRL+CV DE GRUPOS
 
                 If CtrlActivados Then
                     ItemCrearGrupoRaiz.Enabled = True
@@ -281,7 +277,7 @@ Partial Public Class MiPanelControl
                 ItemMostrarBarraPestanas.Checked = My.Settings.MostrarBarraPestaEx
                 ItemOcultarBarraPestanas.Checked = Not My.Settings.MostrarBarraPestaEx
 
-                ' Activar los items de hojas ocultas si hay alguna hoja oculta OJO ADV
+                ' Activar los items de hojas ocultas si hay alguna hoja oculta
 
                 Dim hojaEstaOculta As Boolean = False
                 For Each hoja As Worksheet In Me.libroActual.Worksheets
@@ -319,7 +315,6 @@ Partial Public Class MiPanelControl
                 Dim ExisteGruposConDesc As Boolean = False
 
 
-                'OJO ADV_COL colores
                 For Each nodoG As TreeNode In raiz.Nodes
                     ' Buscamos solo GRUPOS
                     If nodoG.Name.StartsWith("GRUPO_") Then
@@ -425,8 +420,6 @@ Partial Public Class MiPanelControl
 
                 End If
 
-                'FIN OJO ADV_COL colores
-
                 ' Verificar si existe en ___ConfigTree alguna entrada de grupos ocultos en el arbol de carpetas (columna 100)
                 Dim existe_HojasOcultasEnArbol As Boolean = False
                 ' The sheet is looked up only after confirming it exists, because
@@ -478,7 +471,6 @@ Partial Public Class MiPanelControl
 
 
     Private Sub MenuCarpetas_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MenuCarpetas.Opening
-        'OJO FIX 003 ESTABLECER COLOR
         Try
 
             If TreeView1.Nodes.Count > 0 Then
@@ -488,11 +480,10 @@ Partial Public Class MiPanelControl
                 Dim GrupoTieneHojasVisibles As Boolean = False
                 ' These shared flags are reset on every opening so they describe only the
                 ' currently selected group.
-                Funciones.GrupoTieneHojasOcultas = False    ' OJO ADV coloreando pestaña, ocultando pestaña
-                Funciones.GrupoTieneHojasVisibles = False    ' OJO ADV coloreando pestaña, ocultando pestaña
+                Funciones.GrupoTieneHojasOcultas = False
+                Funciones.GrupoTieneHojasVisibles = False
 
-                ' 1. validaciones a nivel de la carpeta seleccionada
-                'OJO ADV_COL colores
+                ' validaciones a nivel de la carpeta seleccionada
                 'Si el nodoSelec tiene hojas visibles entonces habilitamos EstablecerColor
                 Dim itemAsignados As Integer = 0
                 For Each hojax As TreeNode In nodoSelec.Nodes
@@ -510,7 +501,6 @@ Partial Public Class MiPanelControl
                             itemAsignados += 1
 
                         End If
-                        ' FIN OJO ADV coloreando pestaña, ocultando pestaña
 
                     End If
 
@@ -533,16 +523,14 @@ Partial Public Class MiPanelControl
                 ItemCompartirGrupoDeHojasPorCorreo.Enabled = GrupoTieneHojasVisibles
                 ItemExportarGrupo.Enabled = GrupoTieneHojasVisibles
 
-                'OJO FIX 008 CORREGIR CTRL+CV DE GRUPOS OK
                 'Si hay contenido en el portapapeles interno entonces habilitamos ItemPegarEnCarpeta
                 If String.IsNullOrEmpty(PortapapelesMTSM) Then
                     ItemPegarEnCarpeta.Enabled = False
                 Else
                     ItemPegarEnCarpeta.Enabled = True
                 End If
-                'FIN OJO FIX 008 CORREGIR CTRL+CV DE GRUPOS OK
 
-                ' INICIO OJO habilitamos QuitarColor solo si alguna hoja de la carpeta seleccionada ya tiene color
+                ' Habilitamos QuitarColor solo si alguna hoja de la carpeta seleccionada ya tiene color
                 Dim hojasConColor As Boolean = False
                 For Each hojax As TreeNode In nodoSelec.Nodes
                     If hojax.Name = "HOJA" Then
@@ -567,10 +555,7 @@ Partial Public Class MiPanelControl
                 Else ' no tiene hojas visibles no se puede quitar colores
                     ItemQuitarColor.Enabled = False
                 End If
-                ' FIN OJO QuitarColor
 
-
-                'FIN OJO ADV_COL colores
 
             Else
                 ItemEstablecerColor.Enabled = False

@@ -37,7 +37,7 @@ Partial Public Class MiPanelControl
                 Dim esHija As Boolean = (e.Node.Parent IsNot Nothing AndAlso e.Node.Parent.Name.StartsWith("GRUPO_"))
                 Dim esOculta As Boolean = (hojaObj.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetHidden)
 
-                ' 1. Determinar color de pestaña
+                ' Determinar color de pestaña
                 If e.Node.ForeColor <> Color.Empty Then
                     tabColor = e.Node.ForeColor
                 ElseIf esHija AndAlso e.Node.Parent.ForeColor <> Color.Empty Then
@@ -46,7 +46,7 @@ Partial Public Class MiPanelControl
                     tabColor = ObtenerColorPestana(nombreHoja)
                 End If
 
-                ' 2. Determinar color del texto
+                ' Determinar color del texto
                 If esOculta Then
                     nodeColor = Color.Gray
                 Else
@@ -76,7 +76,7 @@ Partial Public Class MiPanelControl
         Dim textAlign As TextFormatFlags = TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine
         Dim nodeBounds As Rectangle = e.Bounds
 
-        ' --- INICIO BLOQUE SOLICITADO (Extensión de fondo) ---
+        ' --- Extensión de fondo ---
         ' Aplicado a todos los dibujos (seleccionado o no)
         Dim background_nodeStart As Integer = e.Bounds.X - 20
         If background_nodeStart < 0 Then background_nodeStart = 0
@@ -191,7 +191,7 @@ Partial Public Class MiPanelControl
     Private Sub ItemEliminarTodasLasDescripociones_Click(sender As System.Object, e As System.EventArgs) Handles ItemEliminarTodasLasDescripociones.Click
         If libroActual Is Nothing Then Exit Sub
 
-        ' 1. Confirmación de la acción
+        ' Confirmación de la acción
         Dim resultado As DialogResult = MessageBox.Show(
         "¿Está seguro de que desea eliminar las descripciones de todos los grupos?" & vbCrLf & vbCrLf &
         "Esto no se puede deshacer si guarda y cierra el archivo.",
@@ -279,7 +279,7 @@ Partial Public Class MiPanelControl
     Private Sub EjecutarExportacionPrevia()
         If libroActual Is Nothing OrElse TreeView1.SelectedNode Is Nothing Then Return
 
-        ' 1. Identificar Seleccion
+        ' Identificar Seleccion
         Dim listaHojasParaExportar As New List(Of String) ' Nombres físicos (Names)
         Dim listaGruposMarcadosParaExportar As New List(Of String) ' Nombres de Grupos
         Dim nodoSeleccionado As TreeNode = TreeView1.SelectedNode
@@ -318,7 +318,7 @@ Partial Public Class MiPanelControl
         End If
 
         ' ==============================================================================
-        ' 2. Mostrar diálogo de opciones p/ exportación
+        ' Mostrar diálogo de opciones p/ exportación
         ' ==============================================================================
         Dim querer_mantener_config As Boolean
         Dim deseo_exportacion_independiente As Boolean
@@ -362,7 +362,7 @@ Partial Public Class MiPanelControl
                         ' --- Exportación a archivos individuales (Solo posible si hay más de 1 hoja!) ---
 
 
-                        ' Paso 2: Si eligió Carpeta y hay más de una hoja
+                        ' Si eligió Carpeta y hay más de una hoja
                         Using fbd As New FolderBrowserDialog()
                             fbd.Description = "Seleccione la carpeta de destino para guardar las hojas independientes:"
                             ' Cancelling the folder dialog exports nothing.
