@@ -431,7 +431,7 @@ Partial Public Class MiPanelControl
                     For i As Integer = 1 To ultimaFila
                         ' Column 100 holds "1" for groups hidden from the tree. A single such row
                         ' is enough to enable showing hidden groups.
-                        If CStr(wsConfig.Cells(i, 100).Value) = "1" Then
+                        If CStr(wsConfig.Cells(i, COLUMNA_CONTROL_VISIBILIDAD).Value) = "1" Then
                             existe_HojasOcultasEnArbol = True
                             Exit For
                         End If

@@ -194,7 +194,7 @@ Partial Public Class MiPanelControl
             Dim hojaDestino As Microsoft.Office.Interop.Excel.Worksheet = libroActual.Sheets(nombreReal)
 
             Using cd As New System.Windows.Forms.ColorDialog()
-                If Convert.ToInt32(hojaDestino.Tab.ColorIndex) <> -4142 Then
+                If Convert.ToInt32(hojaDestino.Tab.ColorIndex) <> Excel.XlColorIndex.xlColorIndexNone Then
                     Dim codigoColor As Integer = Convert.ToInt32(hojaDestino.Tab.Color)
                     cd.Color = System.Drawing.ColorTranslator.FromOle(codigoColor)
                 End If
@@ -243,7 +243,7 @@ Partial Public Class MiPanelControl
         ObtenerColorPestana = Color.Empty
         If ExisteHojaFisica(NombreHoja) Then
             Dim ColorHoja As Integer = CType(libroActual.Sheets(NombreHoja), Microsoft.Office.Interop.Excel.Worksheet).Tab.ColorIndex
-            If Not ColorHoja = -4142 Then
+            If Not ColorHoja = Excel.XlColorIndex.xlColorIndexNone Then
                 Dim CodigoColor As Integer = Convert.ToInt32(CType(libroActual.Sheets(NombreHoja), Microsoft.Office.Interop.Excel.Worksheet).Tab.Color)
                 ObtenerColorPestana = System.Drawing.ColorTranslator.FromOle(CodigoColor)
             End If
