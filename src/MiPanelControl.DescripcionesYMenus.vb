@@ -40,7 +40,6 @@ Partial Public Class MiPanelControl
                 ' the hidden message.
                 If hojaActual.Visible = XlSheetVisibility.xlSheetVisible Then
                     If nodo.Parent IsNot Nothing AndAlso nodo.Parent.Name.StartsWith("GRUPO_") Then
-                        Dim descP As String = CStr(nodo.Parent.Tag)
                         lblDescripcion.Text = "Hoja '" & hojaActual.Name & "' dentro del Grupo """ & nodo.Parent.Text & """."
 
                     Else

@@ -207,8 +207,7 @@ Partial Public Class MiPanelControl
                 libroActual.Application.DisplayAlerts = False ' Para evitar preguntas si se borran datos
                 ' =====================================================
                 ' Llamar a borrado masivo
-                Dim Hoja = ObtenerOCrearHojaOculta(libroActual)
-                Hoja.Range("B:B").ClearContents()
+                ObtenerOCrearHojaOculta(libroActual).Range("B:B").ClearContents()
 
                 ' Recargar el árbol
                 CargarHojasEnArbol("")

@@ -200,8 +200,7 @@ Partial Public Class MiPanelControl
                 End If
 
                 If cd.ShowDialog() = DialogResult.OK Then
-                    Dim ole As Integer = System.Drawing.ColorTranslator.ToOle(cd.Color)
-                    hojaDestino.Tab.Color = ole
+                    hojaDestino.Tab.Color = System.Drawing.ColorTranslator.ToOle(cd.Color)
                     CargarHojasEnArbol(nombreReal)
                 End If
             End Using
