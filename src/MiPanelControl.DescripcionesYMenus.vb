@@ -308,22 +308,22 @@ Partial Public Class MiPanelControl
                 ' Controlamos las opciones de eliminación, colores y resaltados
 
                 Dim raiz As TreeNode = TreeView1.Nodes(0)
-                Dim ExisteGrupoSinDesc As Boolean = False
-                Dim existeHojaCON_Color As Boolean = False
-                Dim ExisteCarpetasConColor As Boolean = False
+                Dim existeHojaDeGrupoConColor As Boolean = False
+                Dim existeHojaConColor As Boolean = False
+                Dim existeGrupo As Boolean = False
                 Dim ExisteGruposConDesc As Boolean = False
 
 
                 For Each nodoG As TreeNode In raiz.Nodes
                     ' Buscamos solo GRUPOS
                     If nodoG.Name.StartsWith("GRUPO_") Then
-                        ExisteCarpetasConColor = True
+                        existeGrupo = True
                         Exit For
                     End If
                 Next
 
                 ' ITEM EN PRINCIPAL ELIMINAR TODAS LAS CARPETAS
-                ItemEliminarTodasLasCarpetas.Enabled = ExisteCarpetasConColor
+                ItemEliminarTodasLasCarpetas.Enabled = existeGrupo
 
                 ' Buscamos algún GRUPO con descripción
                 For Each nodoG As TreeNode In raiz.Nodes
@@ -342,27 +342,27 @@ Partial Public Class MiPanelControl
                     ' Tab.ColorIndex comes back as an Object, hence the conversion. A tab without
                     ' colour reports xlColorIndexNone (-4142), so any other value means the tab is
                     ' coloured.
-                    Dim tabColorXlObjCP As Integer = Convert.ToInt32(hoja.Tab.ColorIndex)
-                    Dim ExisteColorCP As Boolean = (tabColorXlObjCP <> XlColorIndex.xlColorIndexNone)
+                    Dim indiceColorPestana As Integer = Convert.ToInt32(hoja.Tab.ColorIndex)
+                    Dim tieneColor As Boolean = (indiceColorPestana <> XlColorIndex.xlColorIndexNone)
 
-                    If ExisteColorCP = True Then
-                        existeHojaCON_Color = True
+                    If tieneColor = True Then
+                        existeHojaConColor = True
                         ' The lookup lowercases the sheet name, so hojasAsignadas must hold
                         ' lower-case names or coloured sheets will not match.
                         If hojasAsignadas.Contains(hoja.Name.ToLower) Then
-                            ExisteGrupoSinDesc = True
+                            existeHojaDeGrupoConColor = True
                         End If
-                        ' existeHojaCON_Color is already True on this path, so the loop stops as
+                        ' existeHojaConColor is already True on this path, so the loop stops as
                         ' soon as one coloured sheet is also found in hojasAsignadas.
-                        If existeHojaCON_Color = True AndAlso ExisteGrupoSinDesc = True Then Exit For
+                        If existeHojaConColor = True AndAlso existeHojaDeGrupoConColor = True Then Exit For
                     End If
                 Next
 
                 ' ITEMS DE QUITAR COLORES Y RESALTADO
                 If CtrlActivados Then
-                    ItemQuitarColorATodosLosGrupos.Enabled = ExisteGrupoSinDesc ' aquí para grupos
-                    ItemQuitarColorPestanaHojas.Enabled = existeHojaCON_Color  ' aqui para hojas
-                    ItemResaltadoDelTextoDeGruposRaiz.Enabled = existeHojaCON_Color    ' Aquí para las hojas con color
+                    ItemQuitarColorATodosLosGrupos.Enabled = existeHojaDeGrupoConColor ' aquí para grupos
+                    ItemQuitarColorPestanaHojas.Enabled = existeHojaConColor  ' aqui para hojas
+                    ItemResaltadoDelTextoDeGruposRaiz.Enabled = existeHojaConColor    ' Aquí para las hojas con color
                 Else
                     ItemQuitarColorATodosLosGrupos.Enabled = False ' aquí para grupos
                     ItemQuitarColorPestanaHojas.Enabled = False ' aqui para hojas
@@ -371,13 +371,13 @@ Partial Public Class MiPanelControl
 
 
                 ' Actualizamos el UI para MenuItems de ItemResaltadoDelTextoDeGruposRaiz y todos sus subitems
-                If existeHojaCON_Color = True Then
-                    Dim valor_str As String
-                    valor_str = My.Settings.DlgOpcionesResaltadoDef
+                If existeHojaConColor = True Then
+                    Dim opcionResaltado As String
+                    opcionResaltado = My.Settings.DlgOpcionesResaltadoDef
                     ' Stored highlight option: "1" or an empty (never saved) setting means no
                     ' highlight, "2" colours the names, "3" underlines them, and any other value
                     ' selects colour plus underline. Exactly one subitem is checked.
-                    If (valor_str = "1") Or (valor_str = "") Then
+                    If (opcionResaltado = "1") Or (opcionResaltado = "") Then
 
                         ItemSinResalte.Checked = True
 
@@ -385,7 +385,7 @@ Partial Public Class MiPanelControl
                         ItemLíneaInferiorNombres.Checked = False
                         ItemColorYLineaInferiorNombres.Checked = False
 
-                    ElseIf valor_str = "2" Then
+                    ElseIf opcionResaltado = "2" Then
 
                         ItemSinResalte.Checked = False
 
@@ -395,7 +395,7 @@ Partial Public Class MiPanelControl
 
                         ItemColorYLineaInferiorNombres.Checked = False
 
-                    ElseIf valor_str = "3" Then
+                    ElseIf opcionResaltado = "3" Then
 
                         ItemSinResalte.Checked = False
 
@@ -420,7 +420,7 @@ Partial Public Class MiPanelControl
                 End If
 
                 ' Verificar si existe en ___ConfigTree alguna entrada de grupos ocultos en el arbol de carpetas (columna 100)
-                Dim existe_HojasOcultasEnArbol As Boolean = False
+                Dim existeGrupoOculto As Boolean = False
                 ' The sheet is looked up only after confirming it exists, because
                 ' Sheets("___ConfigTree") throws when it is missing.
                 If ExisteHojaFisica("___ConfigTree") = True Then
@@ -431,13 +431,13 @@ Partial Public Class MiPanelControl
                         ' Column 100 holds "1" for groups hidden from the tree. A single such row
                         ' is enough to enable showing hidden groups.
                         If CStr(wsConfig.Cells(i, COLUMNA_CONTROL_VISIBILIDAD).Value) = "1" Then
-                            existe_HojasOcultasEnArbol = True
+                            existeGrupoOculto = True
                             Exit For
                         End If
                     Next
                 End If
 
-                ItemMostrarGruposOcultos.Enabled = existe_HojasOcultasEnArbol
+                ItemMostrarGruposOcultos.Enabled = existeGrupoOculto
 
             Else
                 ' With an empty tree, only these items are switched off; the other items keep the
@@ -484,37 +484,37 @@ Partial Public Class MiPanelControl
 
                 ' validaciones a nivel de la carpeta seleccionada
                 'Si el nodoSelec tiene hojas visibles entonces habilitamos EstablecerColor
-                Dim itemAsignados As Integer = 0
-                For Each hojax As TreeNode In nodoSelec.Nodes
+                Dim cantidadHojasVisibles As Integer = 0
+                For Each nodoHoja As TreeNode In nodoSelec.Nodes
 
-                    If hojax.Name.StartsWith("HOJA") Then
-                        Dim hojaMenuContext As Worksheet = CType(libroActual.Sheets(hojax.Tag.ToString), Worksheet)
+                    If nodoHoja.Name.StartsWith("HOJA") Then
+                        Dim hojaMenuContext As Worksheet = CType(libroActual.Sheets(nodoHoja.Tag.ToString), Worksheet)
 
                         ' Any visibility other than xlSheetHidden, very hidden included, is
-                        ' counted as visible and added to itemAsignados.
+                        ' counted as visible and added to cantidadHojasVisibles.
                         If hojaMenuContext.Visible = XlSheetVisibility.xlSheetHidden Then
                             Funciones.GrupoTieneHojasOcultas = True
                         Else
                             GrupoTieneHojasVisibles = True
                             Funciones.GrupoTieneHojasVisibles = True
-                            itemAsignados += 1
+                            cantidadHojasVisibles += 1
 
                         End If
 
                     End If
 
-                Next hojax
+                Next nodoHoja
 
                 ItemEstablecerColor.Enabled = GrupoTieneHojasVisibles
 
                 ItemReordenarHojasDelGrupo.Enabled = False
-                ' itemAsignados counts visible sheets in the group. Reordering needs at least two,
+                ' cantidadHojasVisibles counts visible sheets in the group. Reordering needs at least two,
                 ' and the share text switches between plural, singular and empty-group forms: 0
                 ' gives the no-sheets text.
-                If itemAsignados > 1 Then
+                If cantidadHojasVisibles > 1 Then
                     ItemCompartirGrupoDeHojasPorCorreo.Text = "Compartir hojas del grupo por correo"
                     ItemReordenarHojasDelGrupo.Enabled = True
-                ElseIf itemAsignados = 1 Then
+                ElseIf cantidadHojasVisibles = 1 Then
                     ItemCompartirGrupoDeHojasPorCorreo.Text = "Compartir hoja del grupo por correo"
                 Else
                     ItemCompartirGrupoDeHojasPorCorreo.Text = "Grupo sin hojas para compartir por correo"
@@ -531,14 +531,14 @@ Partial Public Class MiPanelControl
 
                 ' Habilitamos QuitarColor solo si alguna hoja de la carpeta seleccionada ya tiene color
                 Dim hojasConColor As Boolean = False
-                For Each hojax As TreeNode In nodoSelec.Nodes
-                    If hojax.Name = "HOJA" Then
+                For Each nodoHoja As TreeNode In nodoSelec.Nodes
+                    If nodoHoja.Name = "HOJA" Then
                         ' The existence check keeps a node whose sheet was deleted or renamed from
                         ' throwing when libroActual.Sheets is indexed.
-                        If ExisteHojaFisica(hojax.Tag.ToString) = True Then
-                            Dim hoja As Worksheet = CType(libroActual.Sheets(hojax.Tag.ToString), Worksheet)
-                            Dim hojaTabColorXlColObj As Integer = Convert.ToInt32(hoja.Tab.ColorIndex)
-                            Dim hojaSinColor As Boolean = (hojaTabColorXlColObj = XlColorIndex.xlColorIndexNone)
+                        If ExisteHojaFisica(nodoHoja.Tag.ToString) = True Then
+                            Dim hoja As Worksheet = CType(libroActual.Sheets(nodoHoja.Tag.ToString), Worksheet)
+                            Dim indiceColorPestana As Integer = Convert.ToInt32(hoja.Tab.ColorIndex)
+                            Dim hojaSinColor As Boolean = (indiceColorPestana = XlColorIndex.xlColorIndexNone)
                             If hojaSinColor = False Then ' tiene color
                                 hojasConColor = True
                                 Exit For

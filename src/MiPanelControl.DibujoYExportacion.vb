@@ -286,7 +286,7 @@ Partial Public Class MiPanelControl
         ' When this is True the options dialog is shown. That happens whenever the selection is a
         ' group or a sheet inside one. A loose sheet is exported straight away, without settings
         ' and as a single file.
-        Dim deshabilitarLlevarConfig As Boolean = False
+        Dim puedeLlevarConfig As Boolean = False
 
         If nodoSeleccionado.Name.StartsWith("GRUPO_") Then
             ' Si el nodo elegido es un Grupo, añadir a la lista de iniciales la colección de hojas contenidas
@@ -295,14 +295,14 @@ Partial Public Class MiPanelControl
                 listaHojasParaExportar.Add(nodoHoja.Text) ' Agregamos el nombre físico (Name)
             Next
             hayGruposEnSeleccion = True ' Hay grupos seleccionados
-            deshabilitarLlevarConfig = True 'Como se selecciono un grupo, es factible mantener la exportación de la configuración. Salvo caso de error.
+            puedeLlevarConfig = True 'Como se selecciono un grupo, es factible mantener la exportación de la configuración. Salvo caso de error.
 
         ElseIf nodoSeleccionado.Name = "HOJA" Then
             ' Si el nodo elegido es una Hoja, añadir a la lista de iniciales la propia hoja.
             listaHojasParaExportar.Add(nodoSeleccionado.Text)
             'Si además el nodo elegido es parte de un grupo, y que ese grupo no esté ya entre los elegidos para exportar, anexarlo, a fines de poder exportar su config.
             If nodoSeleccionado.Parent IsNot Nothing AndAlso nodoSeleccionado.Parent.Name.StartsWith("GRUPO_") Then
-                deshabilitarLlevarConfig = True 'Como se selecciono un grupo, es factible mantener la exportación de la configuración. Salvo caso de error.
+                puedeLlevarConfig = True 'Como se selecciono un grupo, es factible mantener la exportación de la configuración. Salvo caso de error.
                 If Not listaGruposMarcadosParaExportar.Contains(nodoSeleccionado.Parent.Text) Then
                     listaGruposMarcadosParaExportar.Add(nodoSeleccionado.Parent.Text)
                 End If
@@ -321,7 +321,7 @@ Partial Public Class MiPanelControl
         ' ==============================================================================
         Dim querer_mantener_config As Boolean
         Dim deseo_exportacion_independiente As Boolean
-        If deshabilitarLlevarConfig Then
+        If puedeLlevarConfig Then
             Using frmExp As New FrmExportarOpciones
                 ' Deshabilitar checkbox si NO hay grupos en la selección
                 If listaGruposMarcadosParaExportar.Count = 0 Then

@@ -241,8 +241,8 @@ Partial Public Class MiPanelControl
     Private Function ObtenerColorPestana(NombreHoja) As System.Drawing.Color
         ObtenerColorPestana = Color.Empty
         If ExisteHojaFisica(NombreHoja) Then
-            Dim ColorHoja As Integer = CType(libroActual.Sheets(NombreHoja), Microsoft.Office.Interop.Excel.Worksheet).Tab.ColorIndex
-            If Not ColorHoja = Excel.XlColorIndex.xlColorIndexNone Then
+            Dim indiceColorHoja As Integer = CType(libroActual.Sheets(NombreHoja), Microsoft.Office.Interop.Excel.Worksheet).Tab.ColorIndex
+            If Not indiceColorHoja = Excel.XlColorIndex.xlColorIndexNone Then
                 Dim CodigoColor As Integer = Convert.ToInt32(CType(libroActual.Sheets(NombreHoja), Microsoft.Office.Interop.Excel.Worksheet).Tab.Color)
                 ObtenerColorPestana = System.Drawing.ColorTranslator.FromOle(CodigoColor)
             End If
