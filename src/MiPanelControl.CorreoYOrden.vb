@@ -326,13 +326,13 @@ Partial Public Class MiPanelControl
             ' ---> DETENER TEMPORALMENTE LA RECARGA
             Funciones.RecargarHojasOnClic = False
 
-            ' 1. RECOPILAR LOS NOMBRES ORIGINALES EN LA ESTRUCTURA DEL ÁRBOL EN UNA LISTA
+            ' RECOPILAR LOS NOMBRES ORIGINALES EN LA ESTRUCTURA DEL ÁRBOL EN UNA LISTA
             Dim listaNombres As New List(Of String)()
             For Each nodoHoja As TreeNode In nodoGrupo.Nodes
                 listaNombres.Add(nodoHoja.Text)
             Next
 
-            ' 2. APLICAR LA ORDENACIÓN EN MEMORIA CON IGNORACIÓN DE MAYÚSCULAS/MINÚSCULAS
+            ' APLICAR LA ORDENACIÓN EN MEMORIA CON IGNORACIÓN DE MAYÚSCULAS/MINÚSCULAS
             If ascendente Then
                 ' OrdinalIgnoreCase compares character codes, not culture rules. Example: "b",
                 ' "A", "c" sort to A, b, c, and descending gives c, b, A. An accented capital such
@@ -343,7 +343,7 @@ Partial Public Class MiPanelControl
                 listaNombres.Reverse()
             End If
 
-            ' 3. FÍSICA DE HOJAS EN EXCEL: Reordenar los elementos SheetObject en la interfaz nativa de Excel
+            ' FÍSICA DE HOJAS EN EXCEL: Reordenar los elementos SheetObject en la interfaz nativa de Excel
             Dim nombrePrimerHoja As String = listaNombres(0)
             If ExisteHojaFisica(nombrePrimerHoja) Then
                 Dim hojaAnterior As Excel.Worksheet = libroActual.Sheets(nombrePrimerHoja)
@@ -360,7 +360,7 @@ Partial Public Class MiPanelControl
                 Next
             End If
 
-            ' 4. ACTUALIZACIÓN DE LA MATRIZ DE DATOS EN '___ConfigTree' (Fila del grupo -> columnas 3+)
+            ' ACTUALIZACIÓN DE LA MATRIZ DE DATOS EN '___ConfigTree' (Fila del grupo -> columnas 3+)
             Dim hojaCfg As Excel.Worksheet = libroActual.Sheets("___ConfigTree")
             ' The sheet's current visibility is saved so it can be restored after the writes.
             Dim visibilidadOriginal As Excel.XlSheetVisibility = hojaCfg.Visible
@@ -385,7 +385,7 @@ Partial Public Class MiPanelControl
             Next
             hojaCfg.Visible = visibilidadOriginal
 
-            ' 5. REORDENAR NODOS EN VIRTUAL EN EL ÁRBOL (TreeView1)
+            ' REORDENAR NODOS EN VIRTUAL EN EL ÁRBOL (TreeView1)
             TreeView1.BeginUpdate()
 
             Dim subnodosOriginales As New Dictionary(Of String, TreeNode)()
