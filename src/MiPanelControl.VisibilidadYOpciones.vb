@@ -12,8 +12,7 @@ Partial Public Class MiPanelControl
         Try
             Dim hwndMenu As IntPtr = controlMenu.Handle
             If hwndMenu <> IntPtr.Zero Then
-                ' 3 is the small rounded corner value of the DWM corner preference.
-                Dim esquinasRedondeadas As Integer = 3
+                Dim esquinasRedondeadas As Integer = DWMWCP_ROUNDSMALL
                 Dim resultadoRedondeadas = DwmSetWindowAttribute(
             hwndMenu,
             DWMWA_WINDOW_CORNER_PREFERENCE,
@@ -217,8 +216,8 @@ Partial Public Class MiPanelControl
     Private Sub QuitarColorAPestana(NombreHoja As String)
         Dim hoja As Excel.Worksheet = CType(libroActual.Sheets(NombreHoja), Excel.Worksheet)
         Dim colorCelda As Integer = CType(hoja.Tab.ColorIndex, Integer)
-        ' -4142 is xlColorIndexNone. Only tabs that have a colour are reset.
-        If colorCelda <> -4142 Then
+        ' Only tabs that have a colour are reset.
+        If colorCelda <> Excel.XlColorIndex.xlColorIndexNone Then
             hoja.Tab.Color = False
         End If
     End Sub
@@ -655,7 +654,7 @@ Partial Public Class MiPanelControl
 
             ' Column 100 of the group's row holds the group's hidden flag, "1" for hidden and "0"
             ' for shown.
-            wsDatos.Cells(filaExcelGrupoSeleccionado, 100).Value = If(ocultar, "1", "0")
+            wsDatos.Cells(filaExcelGrupoSeleccionado, COLUMNA_CONTROL_VISIBILIDAD).Value = If(ocultar, "1", "0")
 
             ' respuesta is only assigned when the question was asked. The child sheets change only
             ' on Yes. No changes just the group flag.
