@@ -82,8 +82,7 @@ Partial Public Class MiPanelControl
 
             Dim outlookApp As Object = CreateObject("Outlook.Application")
 
-            Dim arrayProcesos = System.Diagnostics.Process.GetProcessesByName("OUTLOOK")
-            Dim outlookEstaAbierto As Boolean = (arrayProcesos.Length > 0)
+            Dim outlookEstaAbierto As Boolean = (System.Diagnostics.Process.GetProcessesByName("OUTLOOK").Length > 0)
 
             If outlookEstaAbierto Then
                 Try
@@ -240,8 +239,7 @@ Partial Public Class MiPanelControl
             ' --- DETECCIÓN SEGURA PARA EVITAR CUELGUES MODALES ---
             Dim outlookApp As Object = CreateObject("Outlook.Application")
 
-            Dim arrayProcesos = System.Diagnostics.Process.GetProcessesByName("OUTLOOK")
-            Dim outlookEstaAbierto As Boolean = (arrayProcesos.Length > 0)
+            Dim outlookEstaAbierto As Boolean = (System.Diagnostics.Process.GetProcessesByName("OUTLOOK").Length > 0)
 
             If outlookEstaAbierto Then
                 Try
@@ -372,8 +370,7 @@ Partial Public Class MiPanelControl
             ' rewriting.
             Dim numColumnasDatos As Integer = hojaCfg.Cells(idGrupo, hojaCfg.Columns.Count).End(Excel.XlDirection.xlToLeft).Column
             If numColumnasDatos >= 3 Then
-                Dim rangoDatos As Excel.Range = hojaCfg.Range(hojaCfg.Cells(idGrupo, 3), hojaCfg.Cells(idGrupo, numColumnasDatos))
-                rangoDatos.ClearContents()
+                hojaCfg.Range(hojaCfg.Cells(idGrupo, 3), hojaCfg.Cells(idGrupo, numColumnasDatos)).ClearContents()
             End If
 
             Dim columnaDestino As Integer = 3

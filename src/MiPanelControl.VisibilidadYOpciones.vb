@@ -304,8 +304,7 @@ Partial Public Class MiPanelControl
 
                 If colorGrupo <> Color.Empty Then
                     ' Converted to the OLE colour value that Tab.Color expects.
-                    Dim rgbColor As Integer = System.Drawing.ColorTranslator.ToOle(colorGrupo)
-                    nuevaHoja.Tab.Color = rgbColor
+                    nuevaHoja.Tab.Color = System.Drawing.ColorTranslator.ToOle(colorGrupo)
                 Else
                     nuevaHoja.Tab.ColorIndex = Excel.XlColorIndex.xlColorIndexNone
                 End If
@@ -343,8 +342,7 @@ Partial Public Class MiPanelControl
         End If
         ' The group is identified by the node Text, which is matched against column 1 of
         ' ___ConfigTree.
-        Dim nombreGrupoSeleccionado As String = TreeView1.SelectedNode.Text
-        CrearNuevaHojaFisica(nombreGrupoSeleccionado)
+        CrearNuevaHojaFisica(TreeView1.SelectedNode.Text)
     End Sub
 
     ''' <summary>
