@@ -368,9 +368,9 @@ Partial Public Class MiPanelControl
             ' group's row, or on column 1 if the row is empty. The >= 3 check keeps columns 1 and
             ' 2 from being cleared. Example: names in C..F give 6, so C:F are cleared before
             ' rewriting.
-            Dim numColumnasDatos As Integer = hojaCfg.Cells(idGrupo, hojaCfg.Columns.Count).End(Excel.XlDirection.xlToLeft).Column
-            If numColumnasDatos >= 3 Then
-                hojaCfg.Range(hojaCfg.Cells(idGrupo, 3), hojaCfg.Cells(idGrupo, numColumnasDatos)).ClearContents()
+            Dim ultimaColumnaDatos As Integer = hojaCfg.Cells(idGrupo, hojaCfg.Columns.Count).End(Excel.XlDirection.xlToLeft).Column
+            If ultimaColumnaDatos >= 3 Then
+                hojaCfg.Range(hojaCfg.Cells(idGrupo, 3), hojaCfg.Cells(idGrupo, ultimaColumnaDatos)).ClearContents()
             End If
 
             Dim columnaDestino As Integer = 3

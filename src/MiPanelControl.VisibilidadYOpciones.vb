@@ -215,9 +215,9 @@ Partial Public Class MiPanelControl
 
     Private Sub QuitarColorAPestana(NombreHoja As String)
         Dim hoja As Excel.Worksheet = CType(libroActual.Sheets(NombreHoja), Excel.Worksheet)
-        Dim colorCelda As Integer = CType(hoja.Tab.ColorIndex, Integer)
+        Dim indiceColorPestana As Integer = CType(hoja.Tab.ColorIndex, Integer)
         ' Only tabs that have a colour are reset.
-        If colorCelda <> Excel.XlColorIndex.xlColorIndexNone Then
+        If indiceColorPestana <> Excel.XlColorIndex.xlColorIndexNone Then
             hoja.Tab.Color = False
         End If
     End Sub
