@@ -16,7 +16,6 @@ Public Class FrmMostrarGruposOcultos
         LstGruposOcultos.BackColor = Funciones.DlgBackColor
         LstGruposOcultos.ForeColor = Funciones.DlgForeColor
 
-        ' --- Lógica de Carga Simplificada (Enfoque de Bandera Robusta) ---
         LstGruposOcultos.Items.Clear()
 
         ' If the ___ConfigTree sheet is missing or a read fails, the list is left empty and no
@@ -71,7 +70,6 @@ Public Class FrmMostrarGruposOcultos
             xWBk.Application.DisplayAlerts = False
             Dim xWsTree As Worksheet = xWBk.Sheets("___ConfigTree")
 
-            ' --- Lógica de Mostrado Simplificada ---
             Dim ultimaFila As Integer = xWsTree.Cells(xWsTree.Rows.Count, 1).End(XlDirection.xlUp).Row
             ' La bandera la deja el menú del último grupo abierto: aquí se calcula con las hojas de los grupos elegidos
             Funciones.GrupoTieneHojasOcultas = False
@@ -110,7 +108,7 @@ Public Class FrmMostrarGruposOcultos
                                 ' Recorrer horizontalmente las hojas del grupo hasta encontrar una celda vacía.
                                 Do While Not String.IsNullOrEmpty(nombreHoja)
 
-                                    ' 2. PARA CADA HOJA: Se intenta hacerla visible si existe físicamente.
+                                    ' PARA CADA HOJA: Se intenta hacerla visible si existe físicamente.
                                     If ExisteHojaFisica(nombreHoja) Then
                                         Dim xWShActiva As Worksheet = xWBk.Sheets(nombreHoja)
                                         xWShActiva.Visible = XlSheetVisibility.xlSheetVisible
