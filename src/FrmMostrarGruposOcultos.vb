@@ -31,7 +31,7 @@ Public Class FrmMostrarGruposOcultos
 
             For i As Integer = 1 To ultimaFila
                 Dim nombreGrupo As String = xWsTree.Cells(i, 1).Value ' Columna A para el Nombre Visible
-                Dim estadoOculto As String = xWsTree.Cells(i, 100).Value ' Columna CV para el Estado Permanente
+                Dim estadoOculto As String = xWsTree.Cells(i, COLUMNA_CONTROL_VISIBILIDAD).Value ' Columna CV para el Estado Permanente
                 ' Buscamos si es "ocultado" GLOBALMENTE.
                 If Not String.IsNullOrEmpty(nombreGrupo) AndAlso estadoOculto = "1" Then
                     LstGruposOcultos.Items.Add(nombreGrupo)
@@ -97,7 +97,7 @@ Public Class FrmMostrarGruposOcultos
                     If CStr(xWsTree.Cells(j, 1).Value) = nombreGrupoSeleccionado Then
 
                         ' Actualiza el estado permanente GLOBAL a "No Ocultado".
-                        xWsTree.Cells(j, 100).Value = "0"
+                        xWsTree.Cells(j, COLUMNA_CONTROL_VISIBILIDAD).Value = "0"
 
                         ' Si optó mostrar también las hojas ocultas del grupo seleccionado....
                         If Funciones.GrupoTieneHojasOcultas Then
