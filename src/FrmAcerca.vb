@@ -94,13 +94,11 @@ Public Class FrmAcerca
     Private Sub LinkLabelUrl_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelUrl.LinkClicked
         ' The address is passed to explorer.exe, which opens it with the default handler for that
         ' kind of address.
-        Dim infoISiC As New ProcessStartInfo("explorer.exe", UrlHome)
-        Process.Start(infoISiC)
+        Process.Start(New ProcessStartInfo("explorer.exe", UrlHome))
     End Sub
 
     Private Sub LblActualizar4_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LblActualizar4.LinkClicked
-        Dim infoISiC As New ProcessStartInfo("explorer.exe", UrlRutaArchivoActualizado)
-        Process.Start(infoISiC)
+        Process.Start(New ProcessStartInfo("explorer.exe", UrlRutaArchivoActualizado))
     End Sub
 
     Private Sub LinkLabelConocerMas_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabelConocerMas.LinkClicked
