@@ -43,7 +43,7 @@ Public Class FrmMostrarGruposOcultos
     End Sub
 
     Private Sub GroupBox1_Paint(sender As Object, e As PaintEventArgs) Handles GroupBox1.Paint
-        Call PintarGroupBoxColorTema(Sender, E)
+        Call PintarGroupBoxColorTema(sender, e)
     End Sub
     ''' <summary>
     ''' The list is owner-drawn, so items appear only through this handler.
@@ -110,8 +110,8 @@ Public Class FrmMostrarGruposOcultos
 
                                     ' PARA CADA HOJA: Se intenta hacerla visible si existe físicamente.
                                     If ExisteHojaFisica(nombreHoja) Then
-                                        Dim xWShActiva As Worksheet = xWBk.Sheets(nombreHoja)
-                                        xWShActiva.Visible = XlSheetVisibility.xlSheetVisible
+                                        Dim xWShDelGrupo As Worksheet = xWBk.Sheets(nombreHoja)
+                                        xWShDelGrupo.Visible = XlSheetVisibility.xlSheetVisible
                                     End If
 
                                     currentColumn += 1

@@ -25,9 +25,9 @@ Public Class FrmMostrarHojasOcultas
 
                 Dim ws As Excel.Worksheet = Nothing
 
-                For Each ih As String In LstHojasOcultas.SelectedItems
+                For Each nombreHoja As String In LstHojasOcultas.SelectedItems
                     ' List items are sheet names, so each one is looked up by name.
-                    ws = wkb.Sheets(ih)
+                    ws = wkb.Sheets(nombreHoja)
 
                     ws.Visible = Excel.XlSheetVisibility.xlSheetVisible
                 Next
