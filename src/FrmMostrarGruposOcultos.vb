@@ -48,7 +48,7 @@ Public Class FrmMostrarGruposOcultos
     ''' <summary>
     ''' The list is owner-drawn, so items appear only through this handler.
     ''' </summary>
-    Private Sub LstHojasOcultas_DrawItem(sender As Object, e As DrawItemEventArgs) Handles LstGruposOcultos.DrawItem
+    Private Sub LstGruposOcultos_DrawItem(sender As Object, e As DrawItemEventArgs) Handles LstGruposOcultos.DrawItem
         Call ListBoxesPersonalizados_DrawItem(sender, e)
     End Sub
 

@@ -65,7 +65,7 @@ Public Class FrmMostrarHojasOcultas
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub FrmResaltarColorGrupoEnHojas_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmMostrarHojasOcultas_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.BackColor = DlgBackColor
         Me.LblDescripcion.BackColor = DlgBackColor
         Me.LblDescripcion.ForeColor = DlgForeColor

@@ -57,7 +57,7 @@ Module Funciones
     Public Str_transf_disponible As String = "0"
 
     Public RecargarHojasOnClic As Boolean = True
-    Public ExportarcionExitosa As Boolean = False
+    Public ExportacionExitosa As Boolean = False
 
     'Color de los RadioButton deshabilitados
     Private ReadOnly DlgRadioButtonColorDisable As Color = Color.FromArgb(220, 220, 220)

@@ -19,7 +19,7 @@ Partial Public Class MiPanelControl
     Public MostrarHojasOcultasEnArbol As Boolean = False
     Dim _splitterRestauradoAlArranque As Boolean = False
     Dim _ultimoAnchoContenedorProcesado As Integer = 0
-    Dim UltimotemaOfficeEstablecido As String = ""
+    Dim UltimoTemaOfficeEstablecido As String = ""
     Dim ColorLetraDefNodoBackPerso As Color = Color.FromArgb(50, 49, 48)
     Dim tooltipCentral As New ToolTip()
 
@@ -36,7 +36,7 @@ Partial Public Class MiPanelControl
     End Sub
 
     Private Sub MiPanelControl_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        AddHandler SplitContainer1.Panel2.Paint, AddressOf Panel_Paint2
+        AddHandler SplitContainer1.Panel2.Paint, AddressOf SplitContainer1Panel2_Paint
 
         'Cargar el valor en variable
         If My.Settings.DlgOpcionesResaltadoDef = "" Then
@@ -120,11 +120,11 @@ Partial Public Class MiPanelControl
         ' This is cleared last, so everything above still runs as the first load.
         CargaAppInicial = False
     End Sub
-    Private Sub Panel_Paint1(sender As Object, e As PaintEventArgs) Handles SplitContainer1.Paint
+    Private Sub SplitContainer1_Paint(sender As Object, e As PaintEventArgs) Handles SplitContainer1.Paint
 
-        ' This refresh runs only while the theme differs from UltimotemaOfficeEstablecido, which
+        ' This refresh runs only while the theme differs from UltimoTemaOfficeEstablecido, which
         ' is recorded here once the refresh is done, whichever panel paints first.
-        If ObtenerTemaOffice() <> UltimotemaOfficeEstablecido Then
+        If ObtenerTemaOffice() <> UltimoTemaOfficeEstablecido Then
             EstablecerColoresParaTemaParaUI()
             SuspendLayout()
             ' Theme names not listed here draw no border.
@@ -139,18 +139,18 @@ Partial Public Class MiPanelControl
             End If
             ActualizarIconosColoresHome()
             ActualizarIconosTransfer()
-            ActualizarIconosEnArbolSeguntema()
+            ActualizarIconosEnArbolSegunTema()
             ResumeLayout(False)
             PerformLayout()
             'Determinar que se ha actualizado el tema.
-            UltimotemaOfficeEstablecido = ObtenerTemaOffice()
+            UltimoTemaOfficeEstablecido = ObtenerTemaOffice()
         End If
 
     End Sub
-    Private Sub Panel_Paint2(sender As Object, e As PaintEventArgs)
+    Private Sub SplitContainer1Panel2_Paint(sender As Object, e As PaintEventArgs)
         ' This uses TipoTemaOffice as already set elsewhere. It does not re-read the theme before
         ' choosing the border colour.
-        If ObtenerTemaOffice() <> UltimotemaOfficeEstablecido Then
+        If ObtenerTemaOffice() <> UltimoTemaOfficeEstablecido Then
             SuspendLayout()
             If TipoTemaOffice = "Gris Oscuro" Then
                 ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(82, 82, 82), ButtonBorderStyle.Solid)
@@ -159,7 +159,7 @@ Partial Public Class MiPanelControl
             ElseIf TipoTemaOffice = "Multicolor" Then
                 ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(212, 212, 212), ButtonBorderStyle.Solid)
             ElseIf TipoTemaOffice = "Blanco" Or TipoTemaOffice = "Configuración del Sistema (Blanco)" Then
-                ' The light themes use 232 here but 240 in Panel_Paint1, so the two borders differ
+                ' The light themes use 232 here but 240 in SplitContainer1_Paint, so the two borders differ
                 ' slightly.
                 ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, Color.FromArgb(232, 232, 232), ButtonBorderStyle.Solid)
             End If
@@ -261,7 +261,7 @@ Partial Public Class MiPanelControl
         PerformLayout()
     End Sub
 
-    Public Sub ActualizarIconosEnArbolSeguntema()
+    Public Sub ActualizarIconosEnArbolSegunTema()
         ' An empty tree has no root to update.
         If TreeView1.Nodes.Count = 0 Then Exit Sub
 

@@ -102,12 +102,12 @@ Partial Public Class MiPanelControl
                     System.Diagnostics.Debug.WriteLine("Fallo en enlace COM seguro controlado: " & ex.Message)
                     ' A COM failure falls back to mailto with the same file already saved, so the
                     ' user can still attach it.
-                    ActivarFusibleMailtoGenerico(nombreHoja, rutaArchivoTemporal)
+                    EnviarHojaPorMailto(nombreHoja, rutaArchivoTemporal)
                 End Try
             Else
                 ' Si Outlook no está abierto, saltamos directamente al desvío seguro inmediatamente.
                 System.Diagnostics.Debug.WriteLine("MT Sheet Manager -> Outlook cerrado en RAM. Evitando cuelgue mediante desvío automático.")
-                ActivarFusibleMailtoGenerico(nombreHoja, rutaArchivoTemporal)
+                EnviarHojaPorMailto(nombreHoja, rutaArchivoTemporal)
             End If
 
         Catch ex As Exception
@@ -127,7 +127,7 @@ Partial Public Class MiPanelControl
     ''' <summary>
     ''' Activa un canal universal compatible con Windows 11 y 10 para enviar mensajes mediante mailto.
     ''' </summary>
-    Private Sub ActivarFusibleMailtoGenerico(nombreHoja As String, rutaArchivo As String)
+    Private Sub EnviarHojaPorMailto(nombreHoja As String, rutaArchivo As String)
         Try
             ' Formateamos el asunto y cuerpo por defecto y codificamos los caracteres especiales para la URL
             Dim asuntoCodificado As String = Uri.EscapeDataString("Envío de hoja: " & nombreHoja)
@@ -256,12 +256,12 @@ Partial Public Class MiPanelControl
 
                 Catch ex As Exception
                     System.Diagnostics.Debug.WriteLine("Fallo controlado en COM masivo: " & ex.Message)
-                    ActivarFusibleMailtoMasivo(nombreGrupo, rutaArchivoTemporal)
+                    EnviarGrupoPorMailto(nombreGrupo, rutaArchivoTemporal)
                 End Try
             Else
                 ' Si Outlook no está abierto, saltamos directamente al desvío seguro inmediatamente.
                 System.Diagnostics.Debug.WriteLine("MT Sheet Manager -> Outlook inactivo. Desvío de grupo ejecutado con éxito.")
-                ActivarFusibleMailtoMasivo(nombreGrupo, rutaArchivoTemporal)
+                EnviarGrupoPorMailto(nombreGrupo, rutaArchivoTemporal)
             End If
 
         Catch ex As Exception
@@ -279,7 +279,7 @@ Partial Public Class MiPanelControl
     ''' <summary>
     ''' Activa un canal universal compatible con Windows 11 y 10 para enviar mensajes mediante mailto de forma masiva.
     ''' </summary>
-    Private Sub ActivarFusibleMailtoMasivo(nombreGrupo As String, rutaArchivo As String)
+    Private Sub EnviarGrupoPorMailto(nombreGrupo As String, rutaArchivo As String)
         Try
             ' Formateamos el asunto y cuerpo por defecto y codificamos los caracteres especiales para la URL
             Dim asuntoCodificado As String = Uri.EscapeDataString("Envío de grupo: " & nombreGrupo)

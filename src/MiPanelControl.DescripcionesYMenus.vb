@@ -458,7 +458,7 @@ Partial Public Class MiPanelControl
     End Sub
 
 
-    Private Sub Menuraiz_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles MenuRaiz.Closed
+    Private Sub MenuRaiz_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles MenuRaiz.Closed
         ' Limpiamos la región en el momento preciso en que el menú se cierra.
         Dim menu As ContextMenuStrip = DirectCast(sender, ContextMenuStrip)
         menu.Region = Nothing

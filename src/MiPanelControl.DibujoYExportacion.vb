@@ -376,10 +376,10 @@ Partial Public Class MiPanelControl
                                     ' Each file is named after its sheet plus ".xlsx" inside the
                                     ' chosen folder.
                                     Dim rutaArchivoIndividual As String = Path.Combine(rutaCarpeta, nombreHoja & ".xlsx")
-                                    ' Every file receives the full group list. ExportarcionExitosa
+                                    ' Every file receives the full group list. ExportacionExitosa
                                     ' is read after each call to count successes.
                                     ExportarHojasALibroNuevo(tmpHojasParaExportar, listaGruposMarcadosParaExportar, querer_mantener_config, rutaArchivoIndividual)
-                                    If ExportarcionExitosa Then
+                                    If ExportacionExitosa Then
                                         contadorExportadosExitoso += 1
                                     End If
                                 Next

@@ -65,7 +65,7 @@ Partial Public Class MiPanelControl
                 End If
                 nuevoLibro.SaveAs(rutaFisicaGuardado, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 nuevoLibro.Close(False)
-                ExportarcionExitosa = True
+                ExportacionExitosa = True
             Else
                 app.DisplayAlerts = True
                 Dim guardadoExitoso As Boolean = app.Dialogs(Microsoft.Office.Interop.Excel.XlBuiltInDialog.xlDialogSaveAs).Show()
@@ -75,11 +75,11 @@ Partial Public Class MiPanelControl
                 Else
                     MessageBox.Show("Las hojas seleccionadas han sido exportadas con éxito, pero el nuevo libro aún no se ha guardado.", "Exportación Completada", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                ExportarcionExitosa = True
+                ExportacionExitosa = True
             End If
 
         Catch ex As Exception
-            ExportarcionExitosa = False
+            ExportacionExitosa = False
             MessageBox.Show("Ocurrió un error al intentar exportar las hojas: " & ex.Message, "Error de Exportación", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             app.ScreenUpdating = True

@@ -66,25 +66,25 @@ Partial Public Class MiPanelControl
     ''' </summary>
     Private Sub ItemSinResalte_Click(sender As Object, e As EventArgs) Handles ItemSinResalte.Click
         OpcionResalteParaNombresHojas = "1"
-        EstablecerResalteyRecuperarUltimoNodo(OpcionResalteParaNombresHojas)
+        GuardarYSincronizarResalte(OpcionResalteParaNombresHojas)
     End Sub
 
 
     Private Sub ItemColorNombresHojas_Click(sender As Object, e As EventArgs) Handles ItemColorNombresHojas.Click
         OpcionResalteParaNombresHojas = "2"
-        EstablecerResalteyRecuperarUltimoNodo(OpcionResalteParaNombresHojas)
+        GuardarYSincronizarResalte(OpcionResalteParaNombresHojas)
     End Sub
 
 
     Private Sub ItemLíneaInferiorNombres_Click(sender As Object, e As EventArgs) Handles ItemLíneaInferiorNombres.Click
         OpcionResalteParaNombresHojas = "3"
-        EstablecerResalteyRecuperarUltimoNodo(OpcionResalteParaNombresHojas)
+        GuardarYSincronizarResalte(OpcionResalteParaNombresHojas)
     End Sub
 
 
     Private Sub ItemColorYLineaInferiorNombres_Click(sender As Object, e As EventArgs) Handles ItemColorYLineaInferiorNombres.Click
         OpcionResalteParaNombresHojas = "4"
-        EstablecerResalteyRecuperarUltimoNodo(OpcionResalteParaNombresHojas)
+        GuardarYSincronizarResalte(OpcionResalteParaNombresHojas)
     End Sub
 
 
@@ -565,7 +565,7 @@ Partial Public Class MiPanelControl
     End Sub
 
 
-    Private Sub EstablecerResalteyRecuperarUltimoNodo(OpcionResalte As String)
+    Private Sub GuardarYSincronizarResalte(OpcionResalte As String)
 
         My.Settings.DlgOpcionesResaltadoDef = OpcionResalte
 

@@ -31,7 +31,7 @@ Partial Public Class MiPanelControl
     Dim ultimoNodoHojaSeleccionado As TreeNode
 
     ''' <summary>
-    ''' Color is a structure, so until they are assigned these two hold Color.Empty rather than any
+    ''' Color is a structure, so until it is assigned this field holds Color.Empty rather than any
     ''' visible colour.
     ''' </summary>
     Dim ColorLetraDefTreeview As Color

@@ -4,7 +4,7 @@ Partial Public Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
     Friend WithEvents Application As Microsoft.Office.Interop.Excel.Application
-    Friend PanelPrincipal As Microsoft.Office.Tools.CustomTaskPane
+    Friend UltimoPanelCreado As Microsoft.Office.Tools.CustomTaskPane
 
 End Class
 

@@ -10,7 +10,7 @@ Partial Public Class ThisAddIn
     ''' One task pane per Excel window, keyed by the window handle. Two windows on the same workbook
     ''' get separate panes, and a handle gets a pane only once per session.
     ''' </summary>
-    Private travelPanes As New Dictionary(Of Integer, CustomTaskPane)
+    Private panelesPorVentana As New Dictionary(Of Integer, CustomTaskPane)
         ''' <summary>
         ''' Maps the value of GetHashCode on a worksheet object to the name last seen for it. The
         ''' rename reconciler treats an equal key as the same sheet.
@@ -71,56 +71,56 @@ Partial Public Class ThisAddIn
 
 
                 ' Verificamos si es realmente la primera vez que se crea este panel en la sesión
-                If Not travelPanes.ContainsKey(idVentana) Then
+                If Not panelesPorVentana.ContainsKey(idVentana) Then
                     Dim nuevoPanel As New MiPanelControl()
-                    ' PanelPrincipal is overwritten for each new window, so it refers only to the
+                    ' UltimoPanelCreado is overwritten for each new window, so it refers only to the
                     ' last pane created.
-                    PanelPrincipal = CustomTaskPanes.Add(nuevoPanel, "MT Sheet Manager", Wn)
+                    UltimoPanelCreado = CustomTaskPanes.Add(nuevoPanel, "MT Sheet Manager", Wn)
 
                     ' Roles Principales de Anclaje (Posición Nativa XML de Office)
-                    PanelPrincipal.DockPosition = My.Settings.TaskPaneDockPosition
+                    UltimoPanelCreado.DockPosition = My.Settings.TaskPaneDockPosition
 
                     ' Asignación de Geometría Objetivo por Lado de Anclaje
-                    If PanelPrincipal.DockPosition = MsoCTPDockPosition.msoCTPDockPositionFloating Then ' Modo Flotante (Independiente)
+                    If UltimoPanelCreado.DockPosition = MsoCTPDockPosition.msoCTPDockPositionFloating Then ' Modo Flotante (Independiente)
                         Try
                         Catch ex As Exception
                             Debug.WriteLine("No se pudo posicionar la barra de comandos flotante: " & ex.Message)
                         End Try
                         ' En flotante se restauran el ancho y el alto guardados
-                        PanelPrincipal.Width = My.Settings.TaskPaneWidth
-                        PanelPrincipal.Height = My.Settings.TaskPaneHeight
+                        UltimoPanelCreado.Width = My.Settings.TaskPaneWidth
+                        UltimoPanelCreado.Height = My.Settings.TaskPaneHeight
 
                     Else
                         ' En modo encajado: pegado a la izquierda (0) o a la derecha (2) se restaura el ancho;
                         ' arriba o abajo se restaura el alto
-                        If PanelPrincipal.DockPosition = MsoCTPDockPosition.msoCTPDockPositionLeft OrElse PanelPrincipal.DockPosition = MsoCTPDockPosition.msoCTPDockPositionRight Then
+                        If UltimoPanelCreado.DockPosition = MsoCTPDockPosition.msoCTPDockPositionLeft OrElse UltimoPanelCreado.DockPosition = MsoCTPDockPosition.msoCTPDockPositionRight Then
                             ' A docked pane restores only the dimension it controls. Setting Width
                             ' on a pane docked top or bottom throws.
-                            PanelPrincipal.Width = My.Settings.TaskPaneWidth
+                            UltimoPanelCreado.Width = My.Settings.TaskPaneWidth
                         Else
-                            PanelPrincipal.Height = My.Settings.TaskPaneHeight
+                            UltimoPanelCreado.Height = My.Settings.TaskPaneHeight
                         End If
                     End If
-                    AddHandler PanelPrincipal.DockPositionChanged, AddressOf Panel_GeometryChanged
+                    AddHandler UltimoPanelCreado.DockPositionChanged, AddressOf Panel_GeometryChanged
                     AddHandler nuevoPanel.SizeChanged, AddressOf MiControl_SizeChanged
                     ' These handlers are attached before Visible is set. Restoring visibility
-                    ' raises VisibleChanged before this pane is in travelPanes, so that handler
+                    ' raises VisibleChanged before this pane is in panelesPorVentana, so that handler
                     ' cannot yet find it for this window.
-                    AddHandler PanelPrincipal.VisibleChanged, AddressOf Panel_VisibleStateChange
+                    AddHandler UltimoPanelCreado.VisibleChanged, AddressOf Panel_VisibleStateChange
 
                     '--- Restaurar la Visibilidad Desde el XML de Configuración de Usuario ---
-                    PanelPrincipal.Visible = My.Settings.VisibleOnLoad
+                    UltimoPanelCreado.Visible = My.Settings.VisibleOnLoad
 
                     ' Pasamos el libro actual al panel y lo agregamos al diccionario
                     nuevoPanel.ActualizarDatos(Wn.Parent)
                     ' Registered only after setup finishes. The ContainsKey check above depends on
                     ' this entry to avoid a second pane for the same handle.
-                    travelPanes.Add(idVentana, PanelPrincipal)
+                    panelesPorVentana.Add(idVentana, UltimoPanelCreado)
                     ' Al cerrarse la ventana se destruye su panel: sale de la colección y del diccionario
-                    Dim panelDeLaVentana = PanelPrincipal
+                    Dim panelDeLaVentana = UltimoPanelCreado
                     AddHandler nuevoPanel.Disposed, Sub()
                                                        CustomTaskPanes.Remove(panelDeLaVentana)
-                                                       travelPanes.Remove(idVentana)
+                                                       panelesPorVentana.Remove(idVentana)
                                                    End Sub
                 End If
             End If
@@ -141,8 +141,8 @@ Partial Public Class ThisAddIn
             Dim ventanaActual As Window = Application.ActiveWindow
             If ventanaActual IsNot Nothing Then
                 Dim idVentana As Integer = ventanaActual.Hwnd
-                If travelPanes.ContainsKey(idVentana) Then
-                    Return travelPanes(idVentana)
+                If panelesPorVentana.ContainsKey(idVentana) Then
+                    Return panelesPorVentana(idVentana)
                 End If
             End If
         Catch ex As COMException
@@ -211,14 +211,14 @@ Partial Public Class ThisAddIn
                 End If
                 ' Tabs seen for the first time also count as moved. The reorder step therefore
                 ' runs whenever the position history is rebuilt.
-                If DetectarSiSeMovioPestañaAbajo(libro) Then
+                If DetectarSiSeMovioPestaña(libro) Then
                     PermitirEventos = True
                     ReordenarBaseDatosOcultaPorMovimientoFisico(libro)
                     MensajeOrigenEvento = "Movimiento de pestaña detectado: Activando PermitirEventos = True"
                 End If
             End If
             ' A successful export forces a refresh even when nothing changed on the tabs.
-            If Not PermitirEventos And Funciones.ExportarcionExitosa Then PermitirEventos = True
+            If Not PermitirEventos And Funciones.ExportacionExitosa Then PermitirEventos = True
             If PermitirEventos Then
                 ActualizarPanelDeLibroEspecifico(libro)
                 ' At most one panel reload per OnUpdate pass, and the request is cleared
@@ -268,7 +268,7 @@ Partial Public Class ThisAddIn
     Private Sub Application_WorkbookBeforeClose(Wb As Workbook, ByRef Cancel As Boolean)
         Try
             ' Buscamos el panel del libro que se va a cerrar
-            For Each kvp In travelPanes
+            For Each kvp In panelesPorVentana
                 Dim auxPanel = kvp.Value
                 If auxPanel IsNot Nothing AndAlso auxPanel.Control IsNot Nothing Then
 
@@ -349,7 +349,7 @@ Partial Public Class ThisAddIn
                 Dim libro As Workbook = DirectCast(HojaEliminada.Parent, Workbook)
                 Dim nombreHoja As String = HojaEliminada.Name
 
-                For Each kvp In travelPanes
+                For Each kvp In panelesPorVentana
                     Dim paneUsado = kvp.Value
                     If paneUsado IsNot Nothing AndAlso paneUsado.Control IsNot Nothing Then
                         Dim contenedor As MiPanelControl = DirectCast(paneUsado.Control, MiPanelControl)
@@ -369,7 +369,7 @@ Partial Public Class ThisAddIn
                 ' thread, not on Excel's UI thread.
                 Task.Delay(150).ContinueWith(Sub()
                                                  Dim ctrlAsignado As System.Windows.Forms.Control = Nothing
-                                                 For Each kvp In travelPanes
+                                                 For Each kvp In panelesPorVentana
                                                      Dim paneUsado = kvp.Value
                                                      If paneUsado IsNot Nothing AndAlso paneUsado.Control IsNot Nothing Then
 
@@ -387,7 +387,7 @@ Partial Public Class ThisAddIn
                                                  ' on the pool thread, and the panel is not refreshed
                                                  ' afterwards.
                                                  If ctrlAsignado Is Nothing Then
-                                                     For Each kvp In travelPanes
+                                                     For Each kvp In panelesPorVentana
                                                          Dim paneUsado = kvp.Value
                                                          If paneUsado IsNot Nothing AndAlso paneUsado.Control IsNot Nothing Then
 
@@ -403,7 +403,7 @@ Partial Public Class ThisAddIn
 
                                                      ctrlAsignado.BeginInvoke(Sub()
 
-                                                                                  For Each kvp In travelPanes
+                                                                                  For Each kvp In panelesPorVentana
                                                                                       Dim paneUsado = kvp.Value
                                                                                       If paneUsado IsNot Nothing AndAlso paneUsado.Control IsNot Nothing Then
                                                                                           Dim contenedor As MiPanelControl = DirectCast(paneUsado.Control, MiPanelControl)
@@ -490,7 +490,7 @@ Partial Public Class ThisAddIn
                 ' Ejecutamos el Reconciliador Físico de Nombres antes de dibujar el TreeView
                 DetectarYReconciliarRenombradosDesdeBarraExcel(Wb)
 
-                For Each kvp In travelPanes
+                For Each kvp In panelesPorVentana
                     Dim panelActual As CustomTaskPane = kvp.Value
                     If panelActual IsNot Nothing AndAlso panelActual.Control IsNot Nothing Then
                         Dim contenedor As MiPanelControl = DirectCast(panelActual.Control, MiPanelControl)
@@ -576,7 +576,7 @@ Partial Public Class ThisAddIn
             Dim libro As Workbook = control.ObtenerLibroAsignado()
 
             If libro IsNot Nothing Then
-                For Each kvp In travelPanes
+                For Each kvp In panelesPorVentana
                     Dim panelActual As CustomTaskPane = kvp.Value
                     If panelActual IsNot Nothing AndAlso panelActual.Control Is control Then
 
@@ -648,14 +648,14 @@ Partial Public Class ThisAddIn
     End Function
     ''' <summary>
     ''' Esta función se usa para alivianar las tareas de propagar los cambios de visibilidad en los paneles 
-    ''' abiertos actualmente, esto lo hace siguiendo la misma arquitectura moderna con travelPanes y controles inyectados a través de eventos nativos aislados, 
+    ''' abiertos actualmente, esto lo hace siguiendo la misma arquitectura moderna con panelesPorVentana y controles inyectados a través de eventos nativos aislados, 
     ''' asegurando la memoria RAM estable de las ventanas activas y eliminando la parada total de la interfaz de usuario (UI). 
     ''' </summary>
     ''' <param name="activarprueba"></param>
     Public Sub OcultarBotonEnTodosLosPanelesActivos(activarprueba As Integer)
         Try
             ' Recorremos de forma directa nuestra variable global inyectada por eventos nativos
-            For Each kvp In travelPanes
+            For Each kvp In panelesPorVentana
                 Dim panelActual = kvp.Value
                 If panelActual IsNot Nothing AndAlso panelActual.Control IsNot Nothing Then
 
@@ -692,7 +692,7 @@ Partial Public Class ThisAddIn
         PermitirEventos = False
 
     End Sub
-    Private Sub TuMetodoDeActualizacion(Razon As String)
+    Private Sub RegistrarMotivoDeActualizacion(Razon As String)
         Debug.WriteLine("Actualizado por: " & Razon)
     End Sub
 
@@ -841,7 +841,7 @@ Partial Public Class ThisAddIn
     ''' </summary>
     ''' <param name="Wb"></param>
     ''' <returns></returns>
-    Private Function DetectarSiSeMovioPestañaAbajo(Wb As Workbook) As Boolean
+    Private Function DetectarSiSeMovioPestaña(Wb As Workbook) As Boolean
         If Wb Is Nothing Then Return False
         Try
             Dim movimientoDetectadoFisicamente As Boolean = False
@@ -966,13 +966,13 @@ Partial Public Class ThisAddIn
     End Function
     ''' <summary>
     ''' Propaga el estado de visibilidad de hojas ocultas a todos los paneles abiertos
-    ''' travelPanes dictionary, siguiendo  el mismo patrón de tus callbacks de BeginInvoke
+    ''' panelesPorVentana dictionary, siguiendo  el mismo patrón de tus callbacks de BeginInvoke
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub SincronizarEstadoHojasOcultasEnTodosLosPaneles(mostrarOcultas As Boolean)
         Try
             ' Recorremos de forma directa nuestra variable Dictionary sin necesidad de abrir ventanas por cada hoja
-            For Each kvp In travelPanes
+            For Each kvp In panelesPorVentana
                 Dim panelActual = kvp.Value
 
                 If panelActual IsNot Nothing AndAlso panelActual.Control IsNot Nothing Then
@@ -1025,18 +1025,18 @@ Partial Public Class ThisAddIn
                 End If
             Next
         Catch ex As Exception
-            Debug.WriteLine("Error al propagar la sincronización de hojas ocultas via travelPanes: " & ex.Message)
+            Debug.WriteLine("Error al propagar la sincronización de hojas ocultas via panelesPorVentana: " & ex.Message)
         End Try
     End Sub
     ''' <summary>
     ''' Propaga el estado de resalte a todos los paneles abiertos
-    ''' travelPanes dictionary, siguiendo  el mismo patrón de tus callbacks de BeginInvoke
+    ''' panelesPorVentana dictionary, siguiendo  el mismo patrón de tus callbacks de BeginInvoke
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub SincronizarResalteEnTodosLosPaneles(OpcionResalteParaNombresHojasStr As String)
         Try
             ' Recorremos de forma directa nuestra variable Dictionary sin necesidad de abrir ventanas por cada hoja
-            For Each kvp In travelPanes
+            For Each kvp In panelesPorVentana
                 Dim panelActual = kvp.Value
 
                 If panelActual IsNot Nothing AndAlso panelActual.Control IsNot Nothing Then
@@ -1084,7 +1084,7 @@ Partial Public Class ThisAddIn
                 End If
             Next
         Catch ex As Exception
-            Debug.WriteLine("Error al propagar la sincronización de resalte via travelPanes: " & ex.Message)
+            Debug.WriteLine("Error al propagar la sincronización de resalte via panelesPorVentana: " & ex.Message)
         End Try
     End Sub
 
