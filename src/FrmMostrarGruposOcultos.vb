@@ -24,7 +24,7 @@ Public Class FrmMostrarGruposOcultos
             Dim wb As Workbook = Globals.ThisAddIn.Application.ActiveWorkbook
             If wb Is Nothing Then Return
 
-            Dim xWsTree As Worksheet = wb.Sheets("___ConfigTree")
+            Dim xWsTree As Worksheet = wb.Sheets(NOMBRE_HOJA_CONFIG)
             ' The last used row is found upward from the bottom of column A, so blank rows above
             ' it are still visited and skipped by the empty-name check.
             Dim ultimaFila As Integer = xWsTree.Cells(xWsTree.Rows.Count, 1).End(XlDirection.xlUp).Row
@@ -68,7 +68,7 @@ Public Class FrmMostrarGruposOcultos
         Try
             xWBk.Application.ScreenUpdating = False
             xWBk.Application.DisplayAlerts = False
-            Dim xWsTree As Worksheet = xWBk.Sheets("___ConfigTree")
+            Dim xWsTree As Worksheet = xWBk.Sheets(NOMBRE_HOJA_CONFIG)
 
             Dim ultimaFila As Integer = xWsTree.Cells(xWsTree.Rows.Count, 1).End(XlDirection.xlUp).Row
             ' La bandera la deja el menú del último grupo abierto: aquí se calcula con las hojas de los grupos elegidos

@@ -54,7 +54,7 @@ Partial Public Class MiPanelControl
             ' Cargar hojas de grupos desde hoja "___ConfigTree" oculta
             Dim ws As Microsoft.Office.Interop.Excel.Worksheet = Nothing
             ' Comprobar si existe la hoja de configuración, sino no hay árbol anterior que cargar.
-            If ExisteHojaFisica("___ConfigTree") Then ws = Wb.Sheets("___ConfigTree")
+            If ExisteHojaFisica(NOMBRE_HOJA_CONFIG) Then ws = Wb.Sheets(NOMBRE_HOJA_CONFIG)
 
             Dim nodoASeleccionar As TreeNode = Nothing
             If ws IsNot Nothing Then
@@ -199,7 +199,7 @@ Partial Public Class MiPanelControl
 
                 ' The configuration sheet is created very hidden. This check keeps it out of the
                 ' tree even if it has been made visible.
-                If wsRestante.Name = "___ConfigTree" Then
+                If wsRestante.Name = NOMBRE_HOJA_CONFIG Then
                     Continue For
                 End If
 
@@ -498,16 +498,16 @@ Partial Public Class MiPanelControl
     Private Function ObtenerOCrearHojaOculta(ByVal Wb As Excel.Workbook) As Excel.Worksheet
         Dim configWs As Excel.Worksheet
 
-        If ExisteHojaFisica("___ConfigTree") Then
+        If ExisteHojaFisica(NOMBRE_HOJA_CONFIG) Then
             ' Si la hoja existe obtenerla
-            configWs = Wb.Sheets("___ConfigTree")
+            configWs = Wb.Sheets(NOMBRE_HOJA_CONFIG)
             ' Comprobar la hoja está protegida por si el usuario la desprotegió
             ' desde la interfaz de Excel e intentamos modificar contenido
             configWs.Protect(SEC_HOJA_CONFIG, UserInterfaceOnly:=True, AllowFormattingCells:=False, AllowSorting:=False)
         Else
             ' Crear nueva hoja y ocultarla
             configWs = Wb.Sheets.Add()
-            configWs.Name = "___ConfigTree"
+            configWs.Name = NOMBRE_HOJA_CONFIG
             ' A very hidden sheet cannot be unhidden from the Excel interface, and the tree never
             ' lists it.
             configWs.Visible = Excel.XlSheetVisibility.xlSheetVeryHidden

@@ -327,7 +327,7 @@ Partial Public Class MiPanelControl
         Try
             ' A missing "___ConfigTree" sheet throws, and the Finally still restores the Excel
             ' settings.
-            Dim hojaConfig As EXCEL.Worksheet = CType(libroActual.Sheets("___ConfigTree"), EXCEL.Worksheet)
+            Dim hojaConfig As EXCEL.Worksheet = CType(libroActual.Sheets(NOMBRE_HOJA_CONFIG), EXCEL.Worksheet)
             ' This finds the last row with a value in column A by searching up from the bottom of
             ' the sheet.
             Dim filaMax As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(EXCEL.XlDirection.xlUp).Row
@@ -594,9 +594,9 @@ Partial Public Class MiPanelControl
 
         Try
 
-            If ExisteHojaFisica("___ConfigTree") Then
+            If ExisteHojaFisica(NOMBRE_HOJA_CONFIG) Then
 
-                hojaConfig = CType(libroActual.Sheets("___ConfigTree"), EXCEL.Worksheet)
+                hojaConfig = CType(libroActual.Sheets(NOMBRE_HOJA_CONFIG), EXCEL.Worksheet)
             Else
 
                 ' No config sheet means hojaConfig stays Nothing, so the Finally leaves protection

@@ -54,7 +54,7 @@ Partial Public Class MiPanelControl
 
             ' Eliminamos la hoja técnica oculta para que no viaje en los adjuntos del usuario
             For Each h As Excel.Worksheet In libroTemporal.Worksheets
-                If h.Name = "___ConfigTree" Then
+                If h.Name = NOMBRE_HOJA_CONFIG Then
                     h.Delete()
                     Exit For
                 End If
@@ -187,7 +187,7 @@ Partial Public Class MiPanelControl
             ' Detenemos la recarga en cascada del Workbook para evitar cierres forzosos del objeto
             Funciones.RecargarHojasOnClic = False
 
-            Dim hojaCfg As Excel.Worksheet = libroActual.Sheets("___ConfigTree")
+            Dim hojaCfg As Excel.Worksheet = libroActual.Sheets(NOMBRE_HOJA_CONFIG)
             Dim columnaActual As Integer = 3
             Dim nombreHojaActual As String = hojaCfg.Cells(idGrupo, columnaActual).Value
 
@@ -216,7 +216,7 @@ Partial Public Class MiPanelControl
 
             ' Eliminamos la hoja técnica oculta para que no viaje en los adjuntos del usuario
             For Each h As Excel.Worksheet In libroTemporal.Worksheets
-                If h.Name = "___ConfigTree" Then
+                If h.Name = NOMBRE_HOJA_CONFIG Then
                     h.Delete()
                     Exit For
                 End If
@@ -359,7 +359,7 @@ Partial Public Class MiPanelControl
             End If
 
             ' ACTUALIZACIÓN DE LA MATRIZ DE DATOS EN '___ConfigTree' (Fila del grupo -> columnas 3+)
-            Dim hojaCfg As Excel.Worksheet = libroActual.Sheets("___ConfigTree")
+            Dim hojaCfg As Excel.Worksheet = libroActual.Sheets(NOMBRE_HOJA_CONFIG)
             ' The sheet's current visibility is saved so it can be restored after the writes.
             Dim visibilidadOriginal As Excel.XlSheetVisibility = hojaCfg.Visible
             hojaCfg.Visible = Excel.XlSheetVisibility.xlSheetHidden

@@ -183,7 +183,7 @@ Partial Public Class MiPanelControl
             Funciones.RecargarHojasOnClic = False
 
             ' Eliminamos la hoja oculta de configuración con todos los grupos
-            Dim wsConfig As Worksheet = Me.libroActual.Sheets("___ConfigTree")
+            Dim wsConfig As Worksheet = Me.libroActual.Sheets(NOMBRE_HOJA_CONFIG)
             ' Excel refuses to delete a very hidden sheet, so the config sheet is set to plain
             ' hidden first; the delete then works whichever visibility it had.
             wsConfig.Visible = XlSheetVisibility.xlSheetHidden
@@ -423,9 +423,9 @@ Partial Public Class MiPanelControl
                 Dim existeGrupoOculto As Boolean = False
                 ' The sheet is looked up only after confirming it exists, because
                 ' Sheets("___ConfigTree") throws when it is missing.
-                If ExisteHojaFisica("___ConfigTree") = True Then
+                If ExisteHojaFisica(NOMBRE_HOJA_CONFIG) = True Then
 
-                    Dim wsConfig As Worksheet = Me.libroActual.Sheets("___ConfigTree")
+                    Dim wsConfig As Worksheet = Me.libroActual.Sheets(NOMBRE_HOJA_CONFIG)
                     Dim ultimaFila As Integer = wsConfig.Cells(wsConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
                     For i As Integer = 1 To ultimaFila
                         ' Column 100 holds "1" for groups hidden from the tree. A single such row

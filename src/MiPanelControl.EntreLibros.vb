@@ -82,7 +82,7 @@ Partial Public Class MiPanelControl
 
             If caerEnGrupo AndAlso filaGrupoDestino > 0 Then
                 ' In this sheet, a group's child sheet names start at column 3 of its row.
-                Dim wsCfg As Excel.Worksheet = libroActual.Sheets("___ConfigTree")
+                Dim wsCfg As Excel.Worksheet = libroActual.Sheets(NOMBRE_HOJA_CONFIG)
                 Dim visibilidadOriginal = wsCfg.Visible
                 ' The saved visibility is restored only at the end of this block; an exception
                 ' before then leaves the sheet xlSheetHidden.
@@ -219,7 +219,7 @@ Partial Public Class MiPanelControl
                 Dim listaHojas As New List(Of String)
                 For Each ws As Excel.Worksheet In libroTemp.Worksheets
                     ' The config sheet is never offered for import.
-                    If ws.Name <> "___ConfigTree" Then listaHojas.Add(ws.Name)
+                    If ws.Name <> NOMBRE_HOJA_CONFIG Then listaHojas.Add(ws.Name)
                 Next
                 ' Turned back on while the selection dialog is open, then off again for the
                 ' copies.

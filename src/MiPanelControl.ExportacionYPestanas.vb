@@ -23,13 +23,13 @@ Partial Public Class MiPanelControl
             If incluirConfig AndAlso listaGrupos.Count > 0 Then
                 Dim wsConfigAntiguo As Microsoft.Office.Interop.Excel.Worksheet = Nothing
                 Try
-                    wsConfigAntiguo = libroActual.Sheets("___ConfigTree")
+                    wsConfigAntiguo = libroActual.Sheets(NOMBRE_HOJA_CONFIG)
                 Catch
                 End Try
 
                 If wsConfigAntiguo IsNot Nothing Then
                     Dim wsConfigNuevo As Microsoft.Office.Interop.Excel.Worksheet = nuevoLibro.Sheets.Add(Before:=nuevoLibro.Sheets(1))
-                    wsConfigNuevo.Name = "___ConfigTree"
+                    wsConfigNuevo.Name = NOMBRE_HOJA_CONFIG
 
                     Dim lastRowViejo As Integer = wsConfigAntiguo.Cells(wsConfigAntiguo.Rows.Count, 1).End(Microsoft.Office.Interop.Excel.XlDirection.xlUp).Row
                     Dim filaNuevoConfig As Integer = 1

@@ -411,8 +411,8 @@ Partial Public Class MiPanelControl
             Dim ordenGlobal = New List(Of String)()
             Dim hojaOculta As Excel.Worksheet = Nothing
 
-            If ExisteHojaFisica("___ConfigTree") Then
-                hojaOculta = DirectCast(libroActual.Sheets("___ConfigTree"), Excel.Worksheet)
+            If ExisteHojaFisica(NOMBRE_HOJA_CONFIG) Then
+                hojaOculta = DirectCast(libroActual.Sheets(NOMBRE_HOJA_CONFIG), Excel.Worksheet)
                 Dim ultimaFila As Integer = hojaOculta.Cells(hojaOculta.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
 
                 ' Registry rows are read top to bottom, with sheet names in column 3 onward up to
@@ -432,7 +432,7 @@ Partial Public Class MiPanelControl
 
             ' Agregar hojas no registradas
             For Each ws As Excel.Worksheet In libroActual.Worksheets
-                If ws.Name <> "___ConfigTree" AndAlso Not ordenGlobal.Contains(ws.Name.ToLower()) Then
+                If ws.Name <> NOMBRE_HOJA_CONFIG AndAlso Not ordenGlobal.Contains(ws.Name.ToLower()) Then
                     If String.IsNullOrEmpty(nombreHojaIgnorarAlOrdenar) OrElse ws.Name.ToLower() <> nombreHojaIgnorarAlOrdenar.ToLower() Then
                         ordenGlobal.Add(ws.Name.ToLower())  'Con ToLower() para que haga bien la comparación
                     End If

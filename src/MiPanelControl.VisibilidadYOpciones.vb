@@ -248,7 +248,7 @@ Partial Public Class MiPanelControl
                 nuevaHoja.Tab.ColorIndex = Excel.XlColorIndex.xlColorIndexNone
             Else
                 ' CASO CARPETA: Calcular la última posición real de forma segura
-                Dim wsDatos As Excel.Worksheet = CType(libroActual.Sheets("___ConfigTree"), Excel.Worksheet)
+                Dim wsDatos As Excel.Worksheet = CType(libroActual.Sheets(NOMBRE_HOJA_CONFIG), Excel.Worksheet)
                 ' The last used row in column 1, found by going up from the sheet's bottom row.
                 Dim filaMaxima As Integer = CInt(wsDatos.Cells(wsDatos.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row)
 
@@ -354,7 +354,7 @@ Partial Public Class MiPanelControl
 
         For Each wst As Excel.Worksheet In Wba.Worksheets
             ' Filtro de exclusión estricto: omitimos los configs de control interno
-            If wst.Name <> "___ConfigTree" Then
+            If wst.Name <> NOMBRE_HOJA_CONFIG Then
                 conteoHojas += 1
             End If
         Next
@@ -643,7 +643,7 @@ Partial Public Class MiPanelControl
             libroActual.Application.DisplayAlerts = False
             RecargarHojasOnClic = False
 
-            Dim wsDatos As Excel.Worksheet = CType(libroActual.Sheets("___ConfigTree"), Excel.Worksheet)
+            Dim wsDatos As Excel.Worksheet = CType(libroActual.Sheets(NOMBRE_HOJA_CONFIG), Excel.Worksheet)
             Dim visibilidadOriginalConfigTree As Excel.XlSheetVisibility = wsDatos.Visible
             ' The config sheet is forced hidden while it is edited and restored below to the
             ' visibility read just before.

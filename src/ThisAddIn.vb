@@ -167,8 +167,8 @@ Partial Public Class ThisAddIn
                 ' not.
                 If hoja.Name <> NombreHojaActiva Then
                     ' La pestaña activa cambió de nombre: actualizamos la hoja de configuración
-                    If ExisteHojaFisica(libro, "___ConfigTree") Then
-                        Dim hojaConfig As Worksheet = DirectCast(libro.Sheets("___ConfigTree"), Worksheet)
+                    If ExisteHojaFisica(libro, NOMBRE_HOJA_CONFIG) Then
+                        Dim hojaConfig As Worksheet = DirectCast(libro.Sheets(NOMBRE_HOJA_CONFIG), Worksheet)
                         Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
                         hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                         ' Config layout: column A bounds the rows, and sheet names start in column
@@ -466,7 +466,7 @@ Partial Public Class ThisAddIn
 
 
                     ' The config sheet never triggers a panel reload.
-                    If hojaActual.Name = "___ConfigTree" Then Return
+                    If hojaActual.Name = NOMBRE_HOJA_CONFIG Then Return
                     Dim libro As Workbook = DirectCast(hojaActual.Parent, Workbook)
                     If Funciones.RecargarHojasOnClic Then ActualizarPanelDeLibroEspecifico(libro)
                 End If
@@ -700,8 +700,8 @@ Partial Public Class ThisAddIn
         If Wb Is Nothing Then Return
         Try
             Dim hojaConfig As Worksheet = Nothing
-            If ExisteHojaFisica(Wb, "___ConfigTree") Then
-                hojaConfig = DirectCast(Wb.Sheets("___ConfigTree"), Worksheet)
+            If ExisteHojaFisica(Wb, NOMBRE_HOJA_CONFIG) Then
+                hojaConfig = DirectCast(Wb.Sheets(NOMBRE_HOJA_CONFIG), Worksheet)
             Else
                 Return
             End If
@@ -712,7 +712,7 @@ Partial Public Class ThisAddIn
                 ' Recorremos todas las hojas de Excel en el libro
                 For Each hoja As Worksheet In Wb.Worksheets
                     ' Saltamos la hoja de configuración
-                    If hoja.Name = "___ConfigTree" Then Continue For
+                    If hoja.Name = NOMBRE_HOJA_CONFIG Then Continue For
                     ' --- SEGURO NATIVO DE RAM ANTES DE RECURRIR AL INVENTARIO ---
                     Dim claveObjetoEnRAM As Integer = hoja.GetHashCode()
                     Dim nombreActual As String = hoja.Name
@@ -848,7 +848,7 @@ Partial Public Class ThisAddIn
             Dim contadorPestañasActuales As Integer = 0
             For Each wsActual As Worksheet In Wb.Worksheets
                 ' Saltamos la hoja de base de datos técnica oculta por completo
-                If wsActual.Name = "___ConfigTree" Then Continue For
+                If wsActual.Name = NOMBRE_HOJA_CONFIG Then Continue For
                 contadorPestañasActuales += 1
                 Dim clave As String = wsActual.Name.ToLower()
                 ' Index counts every sheet, including ___ConfigTree. Moving the config sheet
@@ -889,16 +889,16 @@ Partial Public Class ThisAddIn
     ''' </summary>
     Private Sub ReordenarBaseDatosOcultaPorMovimientoFisico(Wb As Workbook)
         Try
-            If ExisteHojaFisica(Wb, "___ConfigTree") Then
+            If ExisteHojaFisica(Wb, NOMBRE_HOJA_CONFIG) Then
 
-                Dim hojaConfig As Worksheet = DirectCast(Wb.Sheets("___ConfigTree"), Worksheet)
+                Dim hojaConfig As Worksheet = DirectCast(Wb.Sheets(NOMBRE_HOJA_CONFIG), Worksheet)
                 hojaConfig.Unprotect(SEC_HOJA_CONFIG)
                 Dim lastRow As Integer = hojaConfig.Cells(hojaConfig.Rows.Count, 1).End(XlDirection.xlUp).Row
 
                 Dim indicesActuales As New Dictionary(Of String, Integer)
                 For Each wsActual As Worksheet In Wb.Worksheets
                     ' Saltamos la hoja de base de datos técnica oculta por completo
-                    If wsActual.Name = "___ConfigTree" Then Continue For
+                    If wsActual.Name = NOMBRE_HOJA_CONFIG Then Continue For
 
                     ' Add would throw on a duplicate key. Excel sheet names are unique ignoring
                     ' case, so the lowercased keys do not collide.
@@ -956,7 +956,7 @@ Partial Public Class ThisAddIn
 
 
                 ' Excluye la hoja oculta
-                If hoja.Name <> "___ConfigTree" Then
+                If hoja.Name <> NOMBRE_HOJA_CONFIG Then
                     contador += 1
                 End If
             Next
