@@ -80,7 +80,7 @@ Partial Public Class MiPanelControl
     End Sub
 
 
-    ' Método auxiliar: busca el nodo visible que ocupa la coordenada vertical coordenadaY
+    ' Método auxiliar: busca el nodo visible que ocupa la coordenada vertical indicada
     Private Function ObtenerNodoPorCoordenadaY(coordenadaY As Integer) As TreeNode
         Try
 
