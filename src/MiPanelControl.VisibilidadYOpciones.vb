@@ -348,11 +348,11 @@ Partial Public Class MiPanelControl
     ''' <summary>
     ''' Counts every sheet except ___ConfigTree. The result is 0 for Nothing.
     ''' </summary>
-    Private Function ContarHojasValidasEnLibro(Wba As Excel.Workbook) As Integer
+    Private Function ContarHojasValidasEnLibro(Wb As Excel.Workbook) As Integer
         Dim conteoHojas As Integer = 0
-        If Wba Is Nothing Then Return 0
+        If Wb Is Nothing Then Return 0
 
-        For Each wst As Excel.Worksheet In Wba.Worksheets
+        For Each wst As Excel.Worksheet In Wb.Worksheets
             ' Filtro de exclusión estricto: omitimos los configs de control interno
             If wst.Name <> NOMBRE_HOJA_CONFIG Then
                 conteoHojas += 1
